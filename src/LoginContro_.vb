@@ -11,9 +11,9 @@ Public Class LoginContro_
         Else
             d = "04/01/" & Trim(Str(Year(Date.Today) - 1))
         End If
-        ' The string is read in the current culture's date order, so it gives April 1 only where
-        ' month comes first.
-        e1 = d
+        ' The string is month first, so it is read with a fixed format and the invariant culture,
+        ' whatever the user's regional date order.
+        e1 = Date.ParseExact(d, "MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         txtstdate.Text = e1
     End Sub
 
@@ -44,7 +44,7 @@ Public Class LoginContro_
         Else
             d = "03/31/" & Trim(Str(Year(Date.Today) + 1))
         End If
-        e1 = d
+        e1 = Date.ParseExact(d, "MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         txtendate.Text = e1
     End Sub
 
