@@ -134,7 +134,7 @@ Public Class SqlConnect
         Request = SQLConfigDataSource(0, 1, cd, attributes)
     End Sub
     Public Sub WebConnect()
-        Dim constr As String = "Data Source=203.0.113.10;Initial Catalog=vendordb;Persist Security Info=True;User ID=<DB_USER>;Password=<DB_PASSWORD>"
+        Dim constr As String = "Data Source=" & My.Settings.WebServer & ";Initial Catalog=vendordb;Persist Security Info=True;User ID=<DB_USER>;Password=<DB_PASSWORD>"
         Me.conn = New OdbcConnection(constr)
         conn.Open()
     End Sub
@@ -536,6 +536,7 @@ Public Class SqlConnect
         cmd = New OdbcCommand("select * from talukacode where dcode = " & distcode & " and tchk = " & True & " order by tcode", conn)
         dr = cmd.ExecuteReader
         If dr.HasRows = False Then
+            dr.Close()
             cmd = New OdbcCommand("select * from talukacode where dcode = " & distcode & " order by tcode", conn)
             dr = cmd.ExecuteReader
         End If
@@ -566,6 +567,7 @@ Public Class SqlConnect
         cmd = New OdbcCommand("select * from dispcode where (dcode = " & dcd & " and tcode = " & tcd & " and dchk = " & True & ") order by dispcode", conn)
         dr = cmd.ExecuteReader
         If dr.HasRows = False Then
+            dr.Close()
             cmd = New OdbcCommand("select * from dispcode where (dcode = " & dcd & " and tcode = " & tcd & ") order by dispcode", conn)
             dr = cmd.ExecuteReader
         End If
@@ -587,6 +589,7 @@ Public Class SqlConnect
                 lst.Items.Add(dr.Item("dname"))
             End While
         Else
+            dr.Close()
             cmd = New OdbcCommand("Select dcode,dname from distcode order by dname", conn)
             dr = cmd.ExecuteReader
             While dr.Read
@@ -605,6 +608,7 @@ Public Class SqlConnect
                 lst.Items.Add(dr.Item("Region"))
             End While
         Else
+            dr.Close()
             cmd = New OdbcCommand("Select region from distcode order by region", conn)
             dr = cmd.ExecuteReader
             While dr.Read

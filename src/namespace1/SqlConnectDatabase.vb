@@ -14,7 +14,7 @@ Public Class SqlConnectDatabase
     Friend Usname, passw As String
 
     Sub WebConnect()
-        Dim connstr As String = "Data Source=203.0.113.10;Initial Catalog=bb;Persist Security Info=True;User ID=appuser;Password=<password>; MultipleActiveResultSets=true"
+        Dim connstr As String = "Data Source=" & My.Settings.WebServer & ";Initial Catalog=bb;Persist Security Info=True;User ID=appuser;Password=<password>; MultipleActiveResultSets=true"
         conn = New SqlClient.SqlConnection(connstr)
         conn.Open()
     End Sub
@@ -406,6 +406,7 @@ Public Class SqlConnectDatabase
         cmd = New SqlClient.SqlCommand("select * from talukacode where dcode = " & distcode & " and tchk = " & True & " order by tcode", conn)
         dr = cmd.ExecuteReader()
         If dr.HasRows = False Then
+            dr.Close()
             cmd = New SqlClient.SqlCommand("select * from talukacode where dcode = " & distcode & " order by tcode", conn)
             dr = cmd.ExecuteReader()
         End If
@@ -435,6 +436,7 @@ Public Class SqlConnectDatabase
         cmd = New SqlClient.SqlCommand("select * from dispcode where (dcode = " & dcd & " and tcode = " & tcd & " and dchk = " & True & ") order by dispcode", conn)
         dr = cmd.ExecuteReader()
         If dr.HasRows = False Then
+            dr.Close()
             cmd = New SqlClient.SqlCommand("select * from dispcode where (dcode = " & dcd & " and tcode = " & tcd & ") order by dispcode", conn)
             dr = cmd.ExecuteReader()
         End If
@@ -458,6 +460,7 @@ Public Class SqlConnectDatabase
                 lst.Items.Add(dr("dname"))
             Loop
         Else
+            dr.Close()
             cmd = New SqlClient.SqlCommand("Select dcode,dname from distcode order by dname", conn)
             dr = cmd.ExecuteReader()
             Do While dr.Read
@@ -481,6 +484,7 @@ Public Class SqlConnectDatabase
                 lst.Items.Add(dr("Region"))
             Loop
         Else
+            dr.Close()
             cmd = New SqlClient.SqlCommand("Select region from distcode order by region", conn)
             dr = cmd.ExecuteReader()
             Do While dr.Read
