@@ -1,14 +1,17 @@
-Imports Applications.namespace1
 
 ''' <summary>
-''' Jobs 13 and 14: blood stock and the registers through SqlConnectDatabase on the SQL Server
-''' stand-in.
+''' Jobs 13 and 14: blood stock and the registers through both data helpers on the SQL Server
+''' stand-in; the registers each class builds its own way are tested in its subclass.
 ''' </summary>
-Public Class BloodBankTests
-    Private ReadOnly db As SqlConnectDatabase = OpenDatabase()
+Public MustInherit Class BloodBankTests
+    Inherits DataJobTests
 
-    Private Sub Component(ByVal id As Integer, ByVal bagno As Integer, ByVal batch As String, ByVal comp As String, ByVal group As String, ByVal tdate As String, ByVal stock As Integer, ByVal bstock As Integer, ByVal rqty As Integer, ByVal mode As String)
-        db.SqlNonQuery("insert into BlRcomp(Id, bagno, batchno, comptype, btype, bgroup, tdate, ctdate, edate, stock, bstock, rqty, mode, septed, sept) values (" &
+    Protected Sub New(ByVal odbc As Boolean)
+        MyBase.New(odbc)
+    End Sub
+
+    Protected Sub Component(ByVal id As Integer, ByVal bagno As Integer, ByVal batch As String, ByVal comp As String, ByVal group As String, ByVal tdate As String, ByVal stock As Integer, ByVal bstock As Integer, ByVal rqty As Integer, ByVal mode As String)
+        Seed("insert into BlRcomp(Id, bagno, batchno, comptype, btype, bgroup, tdate, ctdate, edate, stock, bstock, rqty, mode, septed, sept) values (" &
                        id & ", " & bagno & ", '" & batch & "', '" & comp & "', 'Single', '" & group & "', '" & tdate & "', '" & tdate & "', '30-06-2024', " &
                        stock & ", " & bstock & ", " & rqty & ", '" & mode & "', True, True)")
     End Sub
@@ -18,7 +21,7 @@ Public Class BloodBankTests
         Component(1, 101, "A1", "WB", "A +ve", "01-05-2024", 10, 3, 10, "Received")
         Component(2, 101, "A1", "WB", "A +ve", "05-05-2024", 9, 1, 0, "Issued")
         Component(3, 102, "B1", "WB", "B +ve", "06-05-2024", 4, 0, 4, "Received")
-        db.SqlNonQuery("insert into BlRate(ctype, btype, rate) values ('WB', 'Single', 850)")
+        Seed("insert into BlRate(ctype, btype, rate) values ('WB', 'Single', 850)")
         Dim day = #5/3/2024#, later = #5/10/2024#
 
         Assert.Equal({10, 9}, {db.CompStock("WB", day, "A1", ""), db.CompStock("WB", later, "A1", "")})
@@ -32,9 +35,9 @@ Public Class BloodBankTests
         Assert.Equal(850.0, db.BlRate("WB", "Single"))
         Assert.Null(db.BlRate("FFP", "Single"))
 
-        db.SqlNonQuery("insert into Bdonation(donarid, bagno) values (1, 101)")
-        Assert.False(db.BgNo("101"))
-        Assert.True(db.BgNo("103"))
+        Seed("insert into Bdonation(donarid, bagno, tdate) values (1, 101, '01-05-2024')")
+        Dim free = Function(bag As String) If(UsesOdbc, db.BgNo(bag, #4/1/2024#, #3/31/2025#), db.BgNo(bag))
+        Assert.Equal({False, True}, {free("101"), free("103")})
     End Sub
 
     <Fact>
@@ -67,9 +70,31 @@ Public Class BloodBankTests
         db.BatchAdd(cmb2, "PCV", #4/2/2024#, "Single", "A +ve")
         Assert.Empty(cmb2.Items)
         ' Group third, date fourth: the group is handed on as the bag type.
-        db.SqlNonQuery("update BlRcomp set btype = 'O -ve' where batchno = 'G4'")
+        Seed("update BlRcomp set btype = 'O -ve' where batchno = 'G4'")
         db.BatchAdd(cmb2, "PCV", "O -ve", #5/2/2024#)
         Assert.Equal({"G4"}, Items(cmb2))
+    End Sub
+
+    Protected Sub SeedBagOfDonor()
+        Seed("insert into DonarInf(donarid, dname, rdate) values (1, 'Asha', '01-05-2024')")
+        Seed("insert into Bdonation(donarid, bagno, segno, bqty, tdate) values (1, 101, 'S-9', 350, '01-05-2024')")
+        Component(1, 101, "A1", "WB", "A +ve", "02-05-2024", 1, 1, 1, "Received")
+        Component(2, 101, "A1", "PCV", "A +ve", "02-05-2024", 1, 1, 2, "Received")
+        Component(3, 101, "A1", "PCV", "A +ve", "04-05-2024", 0, 0, 0, "Issued")
+    End Sub
+
+    <Fact>
+    Public Sub CompPreReg1CollectsEachComponentOfABag()
+        SeedBagOfDonor()
+        db.CompPreReg1(#5/1/2024#, #5/31/2024#)
+        Assert.Equal("S-9/350/1/2/2024-06-30 00:00:00/2024-05-04 00:00:00", Scalar("select batchno || '/' || qty || '/' || wwb || '/' || wpcv || '/' || wedt || '/' || pidt from cprereg where bagno = 101"))
+    End Sub
+End Class
+
+Public Class BloodBankOverSqlClient
+    Inherits BloodBankTests
+    Public Sub New()
+        MyBase.New(False)
     End Sub
 
     <Fact>
@@ -78,40 +103,89 @@ Public Class BloodBankTests
         Component(2, 102, "B1", "WB", "B -ve", "01-05-2024", 1, 1, 1, "Received")
         Component(3, 103, "P1", "PCV", "AB +ve", "01-05-2024", 1, 1, 1, "Received")
         Component(4, 101, "A1", "WB", "A +ve", "03-05-2024", 0, 0, 0, "Issued")
-        Dim count = Function(table As String) db.SqlScalarQuery("select count(*) from " & table)
+        Dim count = Function(table As String) Scalar("select count(*) from " & table)
 
         db.CompStockAvail(#5/2/2024#, "WB")
         Assert.Equal({1, 1, 0, 0}, {count("wbbal"), count("pcvbal"), count("ffpbal"), count("rdpbal")})
-        Assert.Equal(1, db.SqlScalarQuery("select bstock from wbbal where wb = 101"))
+        Assert.Equal(1, Scalar("select bstock from wbbal where wb = 101"))
         db.CompStockAvail(#5/4/2024#, "WB")
-        Assert.Equal(0, db.SqlScalarQuery("select bstock from wbbal where wb = 101"))
+        Assert.Equal(0, Scalar("select bstock from wbbal where wb = 101"))
 
         db.BlStockAvail(#5/2/2024#, "")
         Assert.Equal({2, 1}, {count("wbbal"), count("pcvbal")})
         db.BlStockAvail(#5/2/2024#, "A")
         Assert.Equal({1, 0}, {count("wbbal"), count("pcvbal")})
 
-        db.SqlNonQuery("insert into UntestedReg(bagno, btype, bgroup, comptype) values (401, 'Single', 'O +ve', 'FFP')")
-        db.SqlNonQuery("insert into UntestedReg(bagno, btype, bgroup, comptype) values (402, 'Single', 'O -ve', 'SDP')")
+        Seed("insert into UntestedReg(bagno, btype, bgroup, comptype) values (401, 'Single', 'O +ve', 'FFP')")
+        Seed("insert into UntestedReg(bagno, btype, bgroup, comptype) values (402, 'Single', 'O -ve', 'SDP')")
         db.UntestBag(#5/1/2024#, #5/2/2024#)
         Assert.Equal({0, 1, 1}, {count("wbbal"), count("ffpbal"), count("pcvbal")})
-        Assert.Equal(402, db.SqlScalarQuery("select pcv from pcvbal"))
+        Assert.Equal(402, Scalar("select pcv from pcvbal"))
     End Sub
 
     <Fact>
-    Public Sub CompPreRegCollectsEachComponentOfABag()
-        db.SqlNonQuery("insert into DonarInf(donarid, dname, rdate) values (1, 'Asha', '01-05-2024')")
-        db.SqlNonQuery("insert into Bdonation(donarid, bagno, segno, bqty, tdate) values (1, 101, 'S-9', 350, '01-05-2024')")
-        Component(1, 101, "A1", "WB", "A +ve", "02-05-2024", 1, 1, 1, "Received")
-        Component(2, 101, "A1", "PCV", "A +ve", "02-05-2024", 1, 1, 2, "Received")
-        Component(3, 101, "A1", "PCV", "A +ve", "04-05-2024", 0, 0, 0, "Issued")
-        Dim reg = Function() db.SqlScalarQuery("select batchno || '/' || qty || '/' || wwb || '/' || wpcv || '/' || wedt || '/' || pidt from cprereg where bagno = 101")
+    Public Sub CompPreRegReadsTheDonorsSavedQuery()
+        SeedBagOfDonor()
+        Dim reg = Function() Scalar("select batchno || '/' || qty || '/' || wwb || '/' || wpcv || '/' || wedt || '/' || pidt from cprereg where bagno = 101")
 
         db.CompPreReg(#5/1/2024#, #5/31/2024#)
         Assert.Equal("S-9/350/1/2/2024-06-30 00:00:00/2024-05-04 00:00:00", reg())
-        db.CompPreReg1(#5/1/2024#, #5/31/2024#)
-        Assert.Equal("S-9/350/1/2/2024-06-30 00:00:00/2024-05-04 00:00:00", reg())
         db.CompPreReg(#6/1/2024#, #6/30/2024#)
-        Assert.Equal(0, db.SqlScalarQuery("select count(*) from cprereg"))
+        Assert.Equal(0, Scalar("select count(*) from cprereg"))
+    End Sub
+End Class
+
+Public Class BloodBankOverOdbc
+    Inherits BloodBankTests
+    Public Sub New()
+        MyBase.New(True)
+    End Sub
+
+    <Fact>
+    Public Sub FillsTheBalanceTablesRowByRowWithTheRunningStock()
+        Component(1, 101, "A1", "WB", "A +ve", "01-05-2024", 1, 1, 1, "Received")
+        Component(2, 102, "B1", "WB", "B -ve", "01-05-2024", 1, 1, 1, "Received")
+        Component(3, 103, "P1", "PCV", "AB +ve", "01-05-2024", 1, 1, 1, "Received")
+        Component(4, 101, "A1", "WB", "A +ve", "03-05-2024", 0, 0, 0, "Issued")
+        Dim count = Function(table As String) Scalar("select count(*) from " & table)
+
+        db.CompStockAvail(#5/2/2024#, "")
+        Assert.Equal({2, 1}, {count("wbbal"), count("pcvbal")})
+        db.CompStockAvail(#5/4/2024#, "")
+        Assert.Equal({3, 0}, {count("wbbal"), Scalar("select bstock from wbbal where tdate = #03-05-2024#")})
+        db.CompStockAvail(#5/4/2024#, "WB")
+        Assert.Equal({0, 0}, {count("wbbal"), count("pcvbal")})
+
+        db.BlStockAvail(#5/2/2024#, "")
+        Assert.Equal({2, 1}, {count("wbbal"), count("pcvbal")})
+        db.BlStockAvail(#5/2/2024#, "B")
+        Assert.Equal({1, 0}, {count("wbbal"), count("pcvbal")})
+        Assert.Equal(102, Scalar("select wb from wbbal"))
+
+        Seed("insert into UntestedReg(bagno, btype, bgroup, comptype) values (401, 'Single', 'O +ve', 'FFP')")
+        Seed("insert into UntestedReg(bagno, btype, bgroup, comptype) values (402, 'Single', 'O -ve', 'SDP')")
+        db.UntestBag(#5/1/2024#, #5/2/2024#)
+        Assert.Equal({0, 1, 1, 0}, {count("wbbal"), count("ffpbal"), count("sdpbal"), count("pcvbal")})
+    End Sub
+
+    <Fact>
+    Public Sub CompPreRegFillsEachReceivedComponentThroughTsqlUpdates()
+        SeedBagOfDonor()
+        db.CompPreReg(#5/1/2024#, #5/31/2024#)
+        Assert.Equal(2, Scalar("select count(*) from cprereg where bagno = 101 and batchno = 'A1'"))
+        Assert.Equal(2, Scalar("select count(*) from cprereg where wwb = 1 and wpcv = 2 and wedt = #30-06-2024# and pidt = #04-05-2024#"))
+        db.CompPreReg(#6/1/2024#, #6/30/2024#)
+        Assert.Equal(0, Scalar("select count(*) from cprereg"))
+    End Sub
+
+    <Fact>
+    Public Sub MasterRegJoinsDonorTestsComponentsAndIssues()
+        SeedBagOfDonor()
+        Seed("insert into BlTest(bagno, vdrl, hiv, tested) values (101, 'NR', 'NR', 1)")
+        Seed("insert into PatIssueQue(bagno, comptype, pname, page, pbgroup) values (101, 'PCV', 'Mohan', 40, 'A +ve')")
+        db.MasterReg(#5/1/2024#, #5/31/2024#)
+        Assert.Equal("Asha/S-9/NR/NR/1/2/2024-05-04 00:00:00/Mohan/40", Scalar("select dname || '/' || stockno || '/' || vdrl || '/' || hiv || '/' || wb || '/' || pcv || '/' || pcvidate || '/' || pcvname || '/' || pcvage from MasterReg where bagno = 101"))
+        db.MasterReg(#6/1/2024#, #6/30/2024#)
+        Assert.Equal(0, Scalar("select count(*) from MasterReg"))
     End Sub
 End Class

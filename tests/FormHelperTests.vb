@@ -1,13 +1,14 @@
-Imports System.Globalization
-Imports Applications.namespace1
-
 ''' <summary>
-''' Job 15: the form helpers of SqlConnectDatabase, used on real controls under Xvfb.
+''' Job 15: the form helpers of both data helpers, used on real controls under Xvfb.
 ''' </summary>
-Public Class FormHelperTests
+Public MustInherit Class FormHelperTests
+    Inherits DataJobTests
     Implements IDisposable
 
-    Private ReadOnly db As SqlConnectDatabase = OpenDatabase()
+    Protected Sub New(ByVal odbc As Boolean)
+        MyBase.New(odbc)
+    End Sub
+
     Private ReadOnly form As New Form
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -119,5 +120,19 @@ Public Class FormHelperTests
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = before
         End Try
+    End Sub
+End Class
+
+Public Class FormHelperOverSqlClient
+    Inherits FormHelperTests
+    Public Sub New()
+        MyBase.New(False)
+    End Sub
+End Class
+
+Public Class FormHelperOverOdbc
+    Inherits FormHelperTests
+    Public Sub New()
+        MyBase.New(True)
     End Sub
 End Class

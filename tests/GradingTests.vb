@@ -1,16 +1,16 @@
-Imports Applications.namespace1
 
 ''' <summary>
-''' Job 12: nutrition grading through SqlConnectDatabase on the SQL Server stand-in.
+''' Job 12: nutrition grading through both data helpers on the SQL Server stand-in.
 ''' </summary>
-Public Class GradingTests
-    Private ReadOnly db As SqlConnectDatabase = OpenDatabase()
+Public MustInherit Class GradingTests
+    Inherits DataJobTests
 
-    Public Sub New()
-        db.SqlNonQuery("insert into htmaster(height, bsam, bmam, bnor, gsam, gmam, gnor) values (80, 7.0, 8.0, 10.6, 6.5, 7.5, 9.4)")
-        db.SqlNonQuery("insert into htmaster1(height, bsam, bmam, bnor, gsam, gmam, gnor) values (80, 7.2, 8.2, 11.6, 6.7, 7.7, 10.2)")
-        db.SqlNonQuery("insert into agemaster(age, b3sd, b2sd, bmwt, g3sd, g2sd, gmwt) values (12, 8.0, 9.0, 9.6, 7.5, 8.5, 8.9)")
-        db.SqlNonQuery("insert into muac(months, [bmam-2sd], [bnor-1sd], bmedian, b1sd, b2sd, b3sd, [gmam-2sd], [gnor-1sd], gmedian, g1sd, g2sd, g3sd) values (12, 11, 12.5, 14, 15, 16, 17, 10.5, 12, 13.5, 14.5, 15.5, 16.5)")
+    Protected Sub New(ByVal odbc As Boolean)
+        MyBase.New(odbc)
+        Seed("insert into htmaster(height, bsam, bmam, bnor, gsam, gmam, gnor) values (80, 7.0, 8.0, 10.6, 6.5, 7.5, 9.4)")
+        Seed("insert into htmaster1(height, bsam, bmam, bnor, gsam, gmam, gnor) values (80, 7.2, 8.2, 11.6, 6.7, 7.7, 10.2)")
+        Seed("insert into agemaster(age, b3sd, b2sd, bmwt, g3sd, g2sd, gmwt) values (12, 8.0, 9.0, 9.6, 7.5, 8.5, 8.9)")
+        Seed("insert into muac(months, [bmam-2sd], [bnor-1sd], bmedian, b1sd, b2sd, b3sd, [gmam-2sd], [gnor-1sd], gmedian, g1sd, g2sd, g3sd) values (12, 11, 12.5, 14, 15, 16, 17, 10.5, 12, 13.5, 14.5, 15.5, 16.5)")
     End Sub
 
     <Fact>
@@ -45,5 +45,19 @@ Public Class GradingTests
         ' HtMasterNor and HtMastersam switch below 24 and round to whole numbers.
         Assert.Equal({11, 9, 12, 10}, {db.HtMasterNor(1, 80, 23), db.HtMasterNor(2, 80, 23), db.HtMasterNor(1, 80, 24), db.HtMasterNor(2, 80, 24)})
         Assert.Equal({7, 6, 7, 7}, {db.HtMastersam(1, 80, 23), db.HtMastersam(2, 80, 23), db.HtMastersam(1, 80, 24), db.HtMastersam(2, 80, 24)})
+    End Sub
+End Class
+
+Public Class GradingOverSqlClient
+    Inherits GradingTests
+    Public Sub New()
+        MyBase.New(False)
+    End Sub
+End Class
+
+Public Class GradingOverOdbc
+    Inherits GradingTests
+    Public Sub New()
+        MyBase.New(True)
     End Sub
 End Class

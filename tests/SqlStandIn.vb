@@ -28,3 +28,25 @@ Module SqlStandIn
         Return cmb.Items.Cast(Of Object)().Select(Function(o) o.ToString()).ToArray()
     End Function
 End Module
+
+''' <summary>
+''' Base of the data-job tests: each runs through SqlConnectDatabase (SqlClient) and through
+''' SqlConnect (ODBC over FreeTDS), late bound, both on the SQL Server stand-in.
+''' </summary>
+Public MustInherit Class DataJobTests
+    Protected ReadOnly UsesOdbc As Boolean
+    Protected ReadOnly db As Object
+
+    Protected Sub New(ByVal odbc As Boolean)
+        UsesOdbc = odbc
+        db = If(odbc, New SqlConnect(Server, NewDatabaseName(), "tester", "secret"), OpenDatabase())
+    End Sub
+
+    Protected Sub Seed(ByVal sql As String)
+        If UsesOdbc Then db.OdbcNonQuery(sql) Else db.SqlNonQuery(sql)
+    End Sub
+
+    Protected Function Scalar(ByVal sql As String) As Object
+        Return If(UsesOdbc, db.OdbcScalarQuery(sql), db.SqlScalarQuery(sql))
+    End Function
+End Class

@@ -1198,14 +1198,21 @@ Public Class SqlConnect
         AddTextParam(bnm)
         AddTextParam(bg)
         dr = cmd.ExecuteReader
+        ' CBatchStock closes the shared connection, which ends an open reader, so the batch
+        ' numbers are read first.
+        Dim batches As New List(Of Object)
         While dr.Read
-            stock = CBatchStock(cnm, tdt, dr.Item("batchno"))
+            batches.Add(dr.Item("batchno"))
+        End While
+        dr.Close()
+        For Each batch As Object In batches
+            stock = CBatchStock(cnm, tdt, batch)
             If stock > 0 Then
                 With cmb
-                    .Items.Add(dr.Item("batchno"))
+                    .Items.Add(batch)
                 End With
             End If
-        End While
+        Next
         conn.Close()
     End Sub
     Public Sub BatchAdd(ByVal cmb As ComboBox, ByVal cnm As String, ByVal tdt As Date, ByVal bnm As String)
@@ -1215,14 +1222,21 @@ Public Class SqlConnect
         AddTextParam(cnm)
         AddTextParam(bnm)
         dr = cmd.ExecuteReader
+        ' CBatchStock closes the shared connection, which ends an open reader, so the batch
+        ' numbers are read first.
+        Dim batches As New List(Of Object)
         While dr.Read
-            stock = CBatchStock(cnm, tdt, dr.Item("batchno"))
+            batches.Add(dr.Item("batchno"))
+        End While
+        dr.Close()
+        For Each batch As Object In batches
+            stock = CBatchStock(cnm, tdt, batch)
             If stock > 0 Then
                 With cmb
-                    .Items.Add(dr.Item("batchno"))
+                    .Items.Add(batch)
                 End With
             End If
-        End While
+        Next
         conn.Close()
     End Sub
     Public Sub BatchAdd(ByVal cmb As ComboBox, ByVal comtype As String, ByVal bg As String, ByVal idt As Date)

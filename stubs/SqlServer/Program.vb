@@ -90,6 +90,8 @@ Public Class Session
                 End Select
             Loop
         Catch ex As IOException
+        Catch ex As Exception
+            Console.Error.WriteLine(ex)
         Finally
             If db IsNot Nothing Then db.Dispose()
             client.Close()
@@ -198,9 +200,11 @@ Public Class Session
             r.U8()
             values.Add(New KeyValuePair(Of String, Object)(name, ParamValue.Read(r)))
         Loop
+        ' Values without a name (FreeTDS sends them so) take the names of the declarations in order.
+        Dim declared = If(values.Count > 1, Regex.Matches(values(1).Value.ToString(), "@\w+").Cast(Of Match)().Select(Function(m) m.Value).ToList(), New List(Of String))
         Dim parameters As New Dictionary(Of String, Object)
-        For Each v In values.Skip(2)
-            parameters(v.Key) = v.Value
+        For i As Integer = 2 To values.Count - 1
+            parameters(If(values(i).Key = "" AndAlso i - 2 < declared.Count, declared(i - 2), values(i).Key)) = values(i).Value
         Next
         Dim w As New TdsWriter
         Execute(values(0).Value.ToString(), parameters, w, &HFF)
@@ -212,9 +216,15 @@ Public Class Session
 
     ''' <summary>Runs one batch on SQLite and writes its result sets and counts.</summary>
     Private Sub Execute(ByVal sql As String, ByVal parameters As Dictionary(Of String, Object), ByVal w As TdsWriter, ByVal doneToken As Byte)
+        ' Inside a procedure (DONEINPROC) the DONEPROC still follows, so every count says "more".
+        Dim more = If(doneToken = &HFF, 1, 0)
         Try
             Using cmd = db.CreateCommand()
                 cmd.CommandText = Dialect.Rewrite(sql, views)
+                If cmd.CommandText.Trim() = "" Then
+                    w.Done(doneToken, more, 0, 0)
+                    Return
+                End If
                 For Each p In parameters
                     cmd.Parameters.AddWithValue(p.Key, If(TypeOf p.Value Is Date, Dialect.ToStored(p.Value), p.Value))
                 Next
@@ -226,15 +236,15 @@ Public Class Session
                             w.Done(doneToken, &H11, &HC1, rows)
                         End If
                     Loop While rd.NextResult()
-                    If rd.RecordsAffected >= 0 Then w.Done(doneToken, &H10, 0, rd.RecordsAffected) Else w.Done(doneToken, 0, 0, 0)
+                    If rd.RecordsAffected >= 0 Then w.Done(doneToken, &H10 Or more, 0, rd.RecordsAffected) Else w.Done(doneToken, more, 0, 0)
                 End Using
             End Using
         Catch ex As SqliteException
             w.Error(50000, 16, ex.Message.Replace(vbCr, " ").Replace(vbLf, " "))
-            w.Done(doneToken, 2, 0, 0)
+            w.Done(doneToken, 2 Or more, 0, 0)
         Catch ex As FormatException
             w.Error(241, 16, ex.Message)
-            w.Done(doneToken, 2, 0, 0)
+            w.Done(doneToken, 2 Or more, 0, 0)
         End Try
     End Sub
 
@@ -322,6 +332,15 @@ Public Module ParamValue
                 If data Is Nothing Then Return DBNull.Value
                 If type = &HE7 OrElse type = &HEF Then Return Encoding.Unicode.GetString(data)
                 If type = &HA7 OrElse type = &HAF Then Return Encoding.GetEncoding(1252).GetString(data)
+                Return data
+            Case &H63, &H23, &H22
+                r.U32()
+                If type <> &H22 Then r.Bytes(5)
+                Dim len = r.U32()
+                If len = &HFFFFFFFFUI Then Return DBNull.Value
+                Dim data = r.Bytes(CInt(len))
+                If type = &H63 Then Return Encoding.Unicode.GetString(data)
+                If type = &H23 Then Return Encoding.GetEncoding(1252).GetString(data)
                 Return data
             Case &H30 : Return Fixed(&H26, r.Bytes(1))
             Case &H34 : Return Fixed(&H26, r.Bytes(2))
