@@ -9,7 +9,7 @@ Public Class FrmSendEmail
         mail.From = New MailAddress("sender@mail.example")
         mail.Body = "This is test message from Vb.net"
 
-        Dim smptobj As SmtpClient = New SmtpClient("smtp.rediffmail.com")
+        Dim smptobj As SmtpClient = New SmtpClient(My.Settings.SmtpHost)
         ' SmtpClient upgrades the plain connection with STARTTLS, so the server must offer it on
         ' this port.
         smptobj.EnableSsl = True

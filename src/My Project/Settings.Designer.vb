@@ -28,6 +28,15 @@ Namespace My
                 Return CType(Me("WebServer"), String)
             End Get
         End Property
+
+        ''' <summary>SMTP server that FrmSendEmail sends its test mail to.</summary>
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("smtp.rediffmail.com")> _
+        Public ReadOnly Property SmtpHost() As String
+            Get
+                Return CType(Me("SmtpHost"), String)
+            End Get
+        End Property
     End Class
 
     <Global.Microsoft.VisualBasic.HideModuleNameAttribute()> _
