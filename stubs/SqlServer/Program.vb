@@ -1,6 +1,7 @@
 ' Stand-in for SQL Server, part 3: the listener and one session a client connection. It takes
-' SQL logins from logins.txt, opens one SQLite file a database name (made from the library's
-' schema when new) and answers batches and sp_executesql with what SQLite returns.
+' the SQL logins of logins.txt and Windows logins through Kerberos (Gss.vb), opens one SQLite
+' file a database name (made from the library's schema when new) and answers batches and
+' sp_executesql with what SQLite returns.
 '   mono SqlServerStandIn.exe <data folder> <schema.sql> <logins.txt> [port]
 Imports System.Net
 Imports System.Net.Sockets
@@ -136,12 +137,57 @@ Public Class Session
         Dim size = BitConverter.ToInt32(p, 8)
 
         Dim w As New TdsWriter
+        If (p(25) And &H80) <> 0 Then
+            r.Pos = 78
+            Dim sOff = r.U16(), sLen = r.U16()
+            If sLen = &HFFFF Then sLen = BitConverter.ToInt32(p, 90)
+            Dim sspi(sLen - 1) As Byte
+            Array.Copy(p, sOff, sspi, 0, sLen)
+            Return WindowsLogin(sspi, database, size)
+        End If
         If Not Logins.ContainsKey(user) OrElse Logins(user) <> password Then
             w.Error(18456, 14, "Login failed for user '" & user & "'.")
             w.Done(&HFD, 2, 0, 0)
             channel.Send(4, w.ToArray())
             Return False
         End If
+        Welcome(w, database, size)
+        Return True
+    End Function
+
+    ''' <summary>A Windows login: the SSPI token exchange, then the same welcome.</summary>
+    Private Function WindowsLogin(ByVal token As Byte(), ByVal database As String, ByVal size As Integer) As Boolean
+        Using gss As New GssAcceptor
+            Do
+                Dim w As New TdsWriter
+                Dim reply As Byte()
+                Try
+                    reply = gss.Accept(token)
+                Catch ex As UnauthorizedAccessException
+                    Console.Error.WriteLine(ex.Message)
+                    w.Error(18452, 14, "Login failed. The login is from an untrusted domain and cannot be used with Integrated authentication.")
+                    w.Done(&HFD, 2, 0, 0)
+                    channel.Send(4, w.ToArray())
+                    Return False
+                End Try
+                If reply.Length > 0 Then
+                    w.U8(&HED)
+                    w.U16(reply.Length)
+                    w.Raw(reply)
+                End If
+                If gss.Complete Then
+                    Welcome(w, database, size)
+                    Return True
+                End If
+                channel.Send(4, w.ToArray())
+                Dim type As Byte
+                token = channel.ReadMessage(type)
+                If token Is Nothing Then Return False
+            Loop
+        End Using
+    End Function
+
+    Private Sub Welcome(ByVal w As TdsWriter, ByVal database As String, ByVal size As Integer)
         OpenDatabase(database)
         w.EnvChange(1, database, "master")
         w.CollationChange()
@@ -150,8 +196,7 @@ Public Class Session
         w.Done(&HFD, 0, 0, 0)
         channel.Send(4, w.ToArray())
         channel.PacketSize = size
-        Return True
-    End Function
+    End Sub
 
     Private Sub OpenDatabase(ByVal name As String)
         Dim path = IO.Path.Combine(DataFolder, name & ".db")
