@@ -22,13 +22,18 @@ Public Class SqlConnect
     Friend DataName As String
     Friend Usname As String
     Friend passw As String
+    ''' <summary>
+    ''' The attributes are NUL-separated pairs, so they go to the driver manager as bytes: a string
+    ''' would reach it cut at the first NUL.
+    ''' </summary>
     <DllImport("ODBCCP32.DLL", EntryPoint:="SQLConfigDataSource", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)> _
     Private Shared Function SQLConfigDataSource(ByVal hwndParent As Integer, _
         ByVal ByValfRequest As Integer, _
-        <MarshalAs(UnmanagedType.VBByRefStr)> _
-        ByRef lpszDriver As String, _
-        <MarshalAs(UnmanagedType.VBByRefStr)> _
-        ByRef lpszAttributes As String) As Integer
+        ByVal lpszDriver As String, _
+        ByVal lpszAttributes As Byte()) As Integer
+    End Function
+    Private Shared Function SQLConfigDataSource(ByVal hwndParent As Integer, ByVal ByValfRequest As Integer, ByVal lpszDriver As String, ByVal lpszAttributes As String) As Integer
+        Return SQLConfigDataSource(hwndParent, ByValfRequest, lpszDriver, System.Text.Encoding.Default.GetBytes(lpszAttributes & vbNullChar))
     End Function
     Private Enum enuOperation As Integer
         ODBC_ADD_DSN = 1 ' Add data source
