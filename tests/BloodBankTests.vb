@@ -75,6 +75,16 @@ Public MustInherit Class BloodBankTests
         Assert.Equal({"G4"}, Items(cmb2))
     End Sub
 
+    ''' <summary>Bags of three groups and components, one issued later, and two untested bags.</summary>
+    Protected Sub SeedBalanceRows()
+        Component(1, 101, "A1", "WB", "A +ve", "01-05-2024", 1, 1, 1, "Received")
+        Component(2, 102, "B1", "WB", "B -ve", "01-05-2024", 1, 1, 1, "Received")
+        Component(3, 103, "P1", "PCV", "AB +ve", "01-05-2024", 1, 1, 1, "Received")
+        Component(4, 101, "A1", "WB", "A +ve", "03-05-2024", 0, 0, 0, "Issued")
+        Seed("insert into UntestedReg(bagno, btype, bgroup, comptype) values (401, 'Single', 'O +ve', 'FFP')")
+        Seed("insert into UntestedReg(bagno, btype, bgroup, comptype) values (402, 'Single', 'O -ve', 'SDP')")
+    End Sub
+
     Protected Sub SeedBagOfDonor()
         Seed("insert into DonarInf(donarid, dname, rdate) values (1, 'Asha', '01-05-2024')")
         Seed("insert into Bdonation(donarid, bagno, segno, bqty, tdate) values (1, 101, 'S-9', 350, '01-05-2024')")
@@ -99,10 +109,7 @@ Public Class BloodBankOverSqlClient
 
     <Fact>
     Public Sub FillsTheBalanceTablesOnePerComponent()
-        Component(1, 101, "A1", "WB", "A +ve", "01-05-2024", 1, 1, 1, "Received")
-        Component(2, 102, "B1", "WB", "B -ve", "01-05-2024", 1, 1, 1, "Received")
-        Component(3, 103, "P1", "PCV", "AB +ve", "01-05-2024", 1, 1, 1, "Received")
-        Component(4, 101, "A1", "WB", "A +ve", "03-05-2024", 0, 0, 0, "Issued")
+        SeedBalanceRows()
         Dim count = Function(table As String) Scalar("select count(*) from " & table)
 
         db.CompStockAvail(#5/2/2024#, "WB")
@@ -116,8 +123,6 @@ Public Class BloodBankOverSqlClient
         db.BlStockAvail(#5/2/2024#, "A")
         Assert.Equal({1, 0}, {count("wbbal"), count("pcvbal")})
 
-        Seed("insert into UntestedReg(bagno, btype, bgroup, comptype) values (401, 'Single', 'O +ve', 'FFP')")
-        Seed("insert into UntestedReg(bagno, btype, bgroup, comptype) values (402, 'Single', 'O -ve', 'SDP')")
         db.UntestBag(#5/1/2024#, #5/2/2024#)
         Assert.Equal({0, 1, 1}, {count("wbbal"), count("ffpbal"), count("pcvbal")})
         Assert.Equal(402, Scalar("select pcv from pcvbal"))
@@ -143,10 +148,7 @@ Public Class BloodBankOverOdbc
 
     <Fact>
     Public Sub FillsTheBalanceTablesRowByRowWithTheRunningStock()
-        Component(1, 101, "A1", "WB", "A +ve", "01-05-2024", 1, 1, 1, "Received")
-        Component(2, 102, "B1", "WB", "B -ve", "01-05-2024", 1, 1, 1, "Received")
-        Component(3, 103, "P1", "PCV", "AB +ve", "01-05-2024", 1, 1, 1, "Received")
-        Component(4, 101, "A1", "WB", "A +ve", "03-05-2024", 0, 0, 0, "Issued")
+        SeedBalanceRows()
         Dim count = Function(table As String) Scalar("select count(*) from " & table)
 
         db.CompStockAvail(#5/2/2024#, "")
@@ -162,8 +164,6 @@ Public Class BloodBankOverOdbc
         Assert.Equal({1, 0}, {count("wbbal"), count("pcvbal")})
         Assert.Equal(102, Scalar("select wb from wbbal"))
 
-        Seed("insert into UntestedReg(bagno, btype, bgroup, comptype) values (401, 'Single', 'O +ve', 'FFP')")
-        Seed("insert into UntestedReg(bagno, btype, bgroup, comptype) values (402, 'Single', 'O -ve', 'SDP')")
         db.UntestBag(#5/1/2024#, #5/2/2024#)
         Assert.Equal({0, 1, 1, 0}, {count("wbbal"), count("ffpbal"), count("sdpbal"), count("pcvbal")})
     End Sub

@@ -3,8 +3,6 @@
 ' is read from the host program's .config file (applicationSettings, Applications.My.MySettings);
 ' without one the default below applies.
 '------------------------------------------------------------------------------
-Option Strict On
-Option Explicit On
 
 Namespace My
 
