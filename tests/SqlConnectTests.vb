@@ -24,6 +24,19 @@ Public Class SqlConnectTests
     End Sub
 
     <Fact>
+    Public Sub WindowsLoginAndWebConnectOpenThroughTheDriver()
+        Dim name = NewDatabaseName()
+        Dim sqlLogin As New SqlConnect(Server, name, "tester", "secret")
+        sqlLogin.OdbcNonQuery("insert into dept(deptno) values (6)")
+        Dim windows As New SqlConnect(Server, name)
+        Assert.Equal(7, windows.DeptNO())
+
+        windows.WebConnect()
+        windows.OdbcNonQuery("insert into dept(deptno) values (2)")
+        Assert.Equal(3, New SqlConnect(Server, "vendordb", "tester", "secret").DeptNO())
+    End Sub
+
+    <Fact>
     Public Sub NextCustomerBranchAndBagNumbers()
         Assert.Equal({1, 1, 2}, {db.CustId("02", "customer"), db.CustId1("05", "shmaster"), db.BranchId2()})
         Assert.Equal({1, 3001}, {db.BranchId(0), db.BranchId(3)})

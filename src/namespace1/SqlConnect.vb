@@ -78,7 +78,7 @@ Public Class SqlConnect
     Public Sub New(ByVal SevName As String, ByVal DBName As String)
         ServerName = SevName
         DataName = DBName
-        Dim constr As String = "Data Source=" + ServerName + ";Initial Catalog=" + DataName + ";Integrated Security=True"
+        Dim constr As String = "DRIVER={SQL Server};SERVER=" + ServerName + ";DATABASE=" + DataName + ";Trusted_Connection=Yes"
         Me.conn = New OdbcConnection(constr)
         conn.Open()
     End Sub
@@ -139,7 +139,7 @@ Public Class SqlConnect
         Request = SQLConfigDataSource(0, 1, cd, attributes)
     End Sub
     Public Sub WebConnect()
-        Dim constr As String = "Data Source=" & My.Settings.WebServer & ";Initial Catalog=vendordb;Persist Security Info=True;User ID=<DB_USER>;Password=<DB_PASSWORD>"
+        Dim constr As String = "DRIVER={SQL Server};SERVER=" & My.Settings.WebServer & ";DATABASE=vendordb;UID=<DB_USER>;PWD=<DB_PASSWORD>"
         Me.conn = New OdbcConnection(constr)
         conn.Open()
     End Sub
