@@ -19,9 +19,10 @@ Public Class DriveBindingTests
     End Sub
 
     <Fact>
-    Public Sub FirstCallRecordsThisDrive()
+    Public Sub FirstCallRecordsThisDriveAndLaterCallsAcceptIt()
         Assert.True(db.HDDNO())
         Assert.Equal(db.GetDriveSerialNumber(), db.SqlScalarQuery("select hddno from Hdd_No"))
+        Assert.True(db.HDDNO())
     End Sub
 
     <Fact>

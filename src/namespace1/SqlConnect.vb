@@ -661,6 +661,7 @@ Public Class SqlConnect
                 If HDDNO1 <> GetDriveSerialNumber() Then
                     Return False
                 End If
+                HDDNO = True
             End If
         End If
         sConn.Close()

@@ -520,8 +520,8 @@ Public Class SqlConnectDatabase
     End Sub
     ''' <summary>
     ''' Ties the database to one drive. With no row in Hdd_No it stores this drive's serial and
-    ''' returns True. With exactly one row it shows a message and returns False when the stored
-    ''' serial differs from this drive's.
+    ''' returns True. With exactly one row it returns True when the stored serial is this drive's,
+    ''' and otherwise shows a message and returns False.
     ''' </summary>
     Function HDDNO() As Boolean
         conn.Close()
@@ -545,6 +545,7 @@ Public Class SqlConnectDatabase
                     MsgBox("You are Not Valid User..")
                     Return False
                 End If
+                HDDNO = True
             End If
         End If
         conn.Close()
