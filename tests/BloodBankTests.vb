@@ -120,12 +120,14 @@ Public Class BloodBankOverSqlClient
 
         db.BlStockAvail(#5/2/2024#, "")
         Assert.Equal({2, 1}, {count("wbbal"), count("pcvbal")})
+        Component(5, 104, "S1", "SDP", "A -ve", "01-05-2024", 1, 1, 1, "Received")
         db.BlStockAvail(#5/2/2024#, "A")
-        Assert.Equal({1, 0}, {count("wbbal"), count("pcvbal")})
+        Assert.Equal({1, 0, 1}, {count("wbbal"), count("pcvbal"), count("sdpbal")})
+        Assert.Equal(104, Scalar("select sdp from sdpbal"))
 
         db.UntestBag(#5/1/2024#, #5/2/2024#)
-        Assert.Equal({0, 1, 1}, {count("wbbal"), count("ffpbal"), count("pcvbal")})
-        Assert.Equal(402, Scalar("select pcv from pcvbal"))
+        Assert.Equal({0, 1, 1, 0}, {count("wbbal"), count("ffpbal"), count("sdpbal"), count("pcvbal")})
+        Assert.Equal(402, Scalar("select sdp from sdpbal"))
     End Sub
 
     <Fact>

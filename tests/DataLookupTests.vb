@@ -87,8 +87,8 @@ Public MustInherit Class DataLookupTests
         db.BankCodeAdd(cmb, "2%")
         Assert.Equal({"2001 Cash"}, Items(cmb))
         db.GroupCodeAdd(cmb)
-        ' SqlConnect leaves out the reserved accounts; SqlConnectDatabase's test lets every one through.
-        Assert.Equal(If(UsesOdbc, {"1003 State Bank", "2001 Cash"}, {"1003 State Bank", "1005 Suspense", "2001 Cash"}), Items(cmb))
+        ' The reserved accounts, such as 1005, are left out.
+        Assert.Equal({"1003 State Bank", "2001 Cash"}, Items(cmb))
 
         Seed("insert into Statecode(stname) values ('Maharashtra')")
         Seed("insert into Statecode(stname) values ('Goa')")

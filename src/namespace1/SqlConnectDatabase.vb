@@ -260,7 +260,7 @@ Public Class SqlConnectDatabase
         cmd = New SqlClient.SqlCommand("Select * from acmaster where deleted = " & False & " order by cmncode", conn)
         dr = cmd.ExecuteReader()
         Do While dr.Read
-            If (dr("cmncode") <> 7001 Or dr("cmncode") <> 0 Or dr("cmncode") <> 1005 Or dr("cmncode") <> 7002 Or dr("cmncode") <> 6001 Or dr("cmncode") <> 6002 Or dr("cmncode") <> 1005) Then cmb.Items.Add(dr("cmncode").ToString + " " + dr("cmnname"))
+            If (dr("cmncode") <> 7001 And dr("cmncode") <> 0 And dr("cmncode") <> 1005 And dr("cmncode") <> 7002 And dr("cmncode") <> 6001 And dr("cmncode") <> 6002 And dr("cmncode") <> 1005) Then cmb.Items.Add(dr("cmncode").ToString + " " + dr("cmnname"))
         Loop
         dr.Close()
         conn.Close()
@@ -1562,7 +1562,7 @@ Public Class SqlConnectDatabase
             cmd.ExecuteNonQuery()
             cmd = New SqlClient.SqlCommand("Insert into rdpbal (btype,bgroup,rdp,bstock,cdate,edate) select last(btype),last(bgroup),(bagno),last(bstock),last(ctdate),last(edate) from BlRcomp where (( tdate <= #" & edt & "#) and comptype = 'RDP' and (bgroup = '" & A & "' or bgroup = '" & Ab & "')) group by bagno", conn)
             cmd.ExecuteNonQuery()
-            cmd = New SqlClient.SqlCommand("Insert into pcvbal (btype,bgroup,pcv,bstock,cdate,edate) select last(btype),last(bgroup),(bagno),last(bstock),last(ctdate),last(edate) from BlRcomp where (( tdate <= #" & edt & "#) and comptype = 'SDP' and (bgroup = '" & A & "' or bgroup = '" & Ab & "')) group by bagno", conn)
+            cmd = New SqlClient.SqlCommand("Insert into sdpbal (btype,bgroup,sdp,bstock,cdate,edate) select last(btype),last(bgroup),(bagno),last(bstock),last(ctdate),last(edate) from BlRcomp where (( tdate <= #" & edt & "#) and comptype = 'SDP' and (bgroup = '" & A & "' or bgroup = '" & Ab & "')) group by bagno", conn)
             cmd.ExecuteNonQuery()
             cmd = New SqlClient.SqlCommand("Insert into cryobal (btype,bgroup,cryo,bstock,cdate,edate) select last(btype),last(bgroup),(bagno),last(bstock),last(ctdate),last(edate) from BlRcomp where (( tdate <= #" & edt & "# and bstock = " & 1 & ") and comptype = 'CRYO' and (bgroup = '" & A & "' or bgroup = '" & Ab & "')) group by bagno", conn)
             cmd.ExecuteNonQuery()
@@ -1620,7 +1620,7 @@ Public Class SqlConnectDatabase
             cmd.ExecuteNonQuery()
             cmd = New SqlClient.SqlCommand("Insert into rdpbal (btype,bgroup,rdp) select btype,bgroup,bagno from UntestedReg where comptype = 'RDP' order by bagno", conn)
             cmd.ExecuteNonQuery()
-            cmd = New SqlClient.SqlCommand("Insert into pcvbal (btype,bgroup,pcv) select btype,bgroup,bagno from UntestedReg where comptype = 'SDP' order by bagno", conn)
+            cmd = New SqlClient.SqlCommand("Insert into sdpbal (btype,bgroup,sdp) select btype,bgroup,bagno from UntestedReg where comptype = 'SDP' order by bagno", conn)
             cmd.ExecuteNonQuery()
             cmd = New SqlClient.SqlCommand("Insert into cryobal (btype,bgroup,cryo) select btype,bgroup,bagno from UntestedReg where comptype = 'CRYO' order by bagno", conn)
             cmd.ExecuteNonQuery()
