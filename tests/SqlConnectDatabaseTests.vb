@@ -23,7 +23,8 @@ Public Class SqlConnectDatabaseTests
 
         db.SqlNonQuery("insert into dept(deptno) values (4)")
         Dim name = db.BlConn.Database
-        db.SqlConnect("appuser", "ignored")
+        Assert.Throws(Of SqlException)(Sub() db.SqlConnect("appuser", "wrong"))
+        db.SqlConnect("tester", "secret")
         Assert.Equal(name, db.BlConn.Database)
         Assert.Equal(5, db.DeptNO())
         db.SqlConnect("app")

@@ -59,7 +59,7 @@ Public Class SqlConnectDatabase
         End Set
     End Property
     Sub SqlConnect(ByVal uid As String, ByVal paw As String)
-        Dim connstr As String = "Data Source=" + ServerName + ";Initial Catalog=" + DataName + ";User ID=appuser;Password=<password>; MultipleActiveResultSets=true"
+        Dim connstr As String = "Data Source=" + ServerName + ";Initial Catalog=" + DataName + ";User ID=" + uid + ";Password=" + paw + "; MultipleActiveResultSets=true"
         conn = New SqlClient.SqlConnection(connstr)
         conn.Open()
     End Sub
