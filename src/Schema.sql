@@ -55,7 +55,7 @@ CREATE TABLE MasterReg (bagno int, tdate datetime, ttime nvarchar(20), stockno n
   vdrl nvarchar(10), hbsag nvarchar(10), hcv nvarchar(10), hiv nvarchar(10), mp nvarchar(10), anti nvarchar(10), remark nvarchar(100), moff nvarchar(50),
   wb int, wbedate datetime, wbidate datetime, wbname nvarchar(100), wbage int, wbgender nvarchar(10),
   pcv int, pcvedate datetime, pcvidate datetime, pcvname nvarchar(100), pcvage int, pcvgender nvarchar(10),
-  ffp int, ffpedate datetime, ffpidate datetime, ffpname nvarchar(100), ffpgender nvarchar(10),
+  ffp int, ffpedate datetime, ffpidate datetime, ffpname nvarchar(100), ffpage int, ffpgender nvarchar(10),
   rdp int, rdpedate datetime, rdpidate datetime, rdpname nvarchar(100), rdpage int, rdpgender nvarchar(10),
   sdp int, sdpedate datetime, sdpidate datetime, sdpname nvarchar(100), sdpage int, sdpgender nvarchar(10));
 

@@ -158,7 +158,7 @@ Public Class BloodBankOverOdbc
         db.CompStockAvail(#5/4/2024#, "")
         Assert.Equal({3, 0}, {count("wbbal"), Scalar("select bstock from wbbal where tdate = #03-05-2024#")})
         db.CompStockAvail(#5/4/2024#, "WB")
-        Assert.Equal({0, 0}, {count("wbbal"), count("pcvbal")})
+        Assert.Equal({3, 0}, {count("wbbal"), count("pcvbal")})
 
         db.BlStockAvail(#5/2/2024#, "")
         Assert.Equal({2, 1}, {count("wbbal"), count("pcvbal")})
@@ -185,8 +185,10 @@ Public Class BloodBankOverOdbc
         SeedBagOfDonor()
         Seed("insert into BlTest(bagno, vdrl, hiv, tested) values (101, 'NR', 'NR', 1)")
         Seed("insert into PatIssueQue(bagno, comptype, pname, page, pbgroup) values (101, 'PCV', 'Mohan', 40, 'A +ve')")
+        Seed("insert into PatIssueQue(bagno, comptype, pname, page, pbgroup) values (101, 'FFP', 'Ravi', 55, 'A +ve')")
         db.MasterReg(#5/1/2024#, #5/31/2024#)
         Assert.Equal("Asha/S-9/NR/NR/1/2/2024-05-04 00:00:00/Mohan/40", Scalar("select dname || '/' || stockno || '/' || vdrl || '/' || hiv || '/' || wb || '/' || pcv || '/' || pcvidate || '/' || pcvname || '/' || pcvage from MasterReg where bagno = 101"))
+        Assert.Equal("Ravi/55/-", Scalar("select ffpname || '/' || ffpage || '/' || coalesce(wbage, '-') from MasterReg where bagno = 101"))
         db.MasterReg(#6/1/2024#, #6/30/2024#)
         Assert.Equal(0, Scalar("select count(*) from MasterReg"))
     End Sub

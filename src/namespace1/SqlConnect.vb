@@ -1385,7 +1385,7 @@ Public Class SqlConnect
         cmd.ExecuteNonQuery()
         cmd = New OdbcCommand("UPDATE masterreg INNER JOIN BlRcomp ON masterreg.bagno = Blrcomp.bagno SET masterreg.wbidate = BlRcomp.tdate, masterreg.bno = BlRcomp.billno WHERE (masterreg.bagno=BlRcomp.bagno and (BlrComp.comptype like 'WB' and mode like 'Issued'))", conn)
         cmd.ExecuteNonQuery()
-        cmd = New OdbcCommand("UPDATE masterreg INNER JOIN PatIssueQue ON masterreg.bagno = PatIssueQue.bagno SET masterreg.ffpname = PatIssueQue.pname, masterreg.wbage = PatIssueQue.page, masterreg.ffpgender = PatIssueQue.pbgroup WHERE (masterreg.bagno=PatIssueQue.bagno and (PatIssueQue.comptype like 'FFP'))", conn)
+        cmd = New OdbcCommand("UPDATE masterreg INNER JOIN PatIssueQue ON masterreg.bagno = PatIssueQue.bagno SET masterreg.ffpname = PatIssueQue.pname, masterreg.ffpage = PatIssueQue.page, masterreg.ffpgender = PatIssueQue.pbgroup WHERE (masterreg.bagno=PatIssueQue.bagno and (PatIssueQue.comptype like 'FFP'))", conn)
         cmd.ExecuteNonQuery()
         cmd = New OdbcCommand("UPDATE masterreg INNER JOIN PatIssueQue ON masterreg.bagno = PatIssueQue.bagno SET masterreg.pcvname = PatIssueQue.pname, masterreg.pcvage = PatIssueQue.page, masterreg.pcvgender = PatIssueQue.pbgroup WHERE (masterreg.bagno=PatIssueQue.bagno and (PatIssueQue.comptype like 'PCV'))", conn)
         cmd.ExecuteNonQuery()
@@ -1451,6 +1451,11 @@ Public Class SqlConnect
             cmd = New OdbcCommand("Insert into sdpbal (bgroup,tdate,cdate,edate,sdp,bstock,btype) SELECT bgroup,tdate,ctdate,edate,bagno,LAST_VALUE(bstock) OVER (ORDER BY tdate) Bstock, btype FROM Blrcomp where (comptype like 'SDP' and (tdate <= '" & edt & "')) order by tdate", conn)
             cmd.ExecuteNonQuery()
             cmd = New OdbcCommand("Insert into cryobal (bgroup,tdate,cdate,edate,cryo,bstock,btype) SELECT bgroup,tdate,ctdate,edate,bagno,LAST_VALUE(bstock) OVER (ORDER BY tdate) Bstock, btype FROM Blrcomp where (comptype like 'CRYO' and (tdate <= '" & edt & "')) order by tdate", conn)
+            cmd.ExecuteNonQuery()
+        Else
+            cmd = New OdbcCommand("Insert into " & unt & "bal (bgroup,tdate,cdate,edate," & unt & ",bstock,btype) SELECT bgroup,tdate,ctdate,edate,bagno,LAST_VALUE(bstock) OVER (ORDER BY tdate) Bstock, btype FROM Blrcomp where (comptype like ? and (tdate <= ?)) order by tdate", conn)
+            AddTextParam(unt)
+            cmd.Parameters.AddWithValue("?", edt)
             cmd.ExecuteNonQuery()
         End If
         conn.Close()
