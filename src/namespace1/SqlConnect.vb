@@ -327,9 +327,9 @@ Public Class SqlConnect
     Public Sub Trans_Mod_camt(ByVal mac As Integer, ByVal acn As Integer, ByVal tdt As Date, ByVal camt As Integer, ByVal md As Integer, ByVal vn As Integer)
         Conn_Status()
         If md = 0 Then
-            cmd = New OdbcCommand(" update transmaster set camt = " & camt & ",tot1 = " & camt & " where ((macno = " & mac & " and acno = " & acn & " and vno = " & vn & ") and (tdate = '" & Format(tdt, "dd/MM/yyyy") & "' ))", conn)
+            cmd = New OdbcCommand(" update transmaster set camt = " & camt & ",tot1 = " & camt & " where ((macno = " & mac & " and acno = " & acn & " and vno = " & vn & ") and (tdate = '" & tdt & "' ))", conn)
         Else
-            cmd = New OdbcCommand(" update transmaster set tcamt = " & camt & ",tot1 = " & camt & " where ((macno = " & mac & " and acno = " & acn & " and vno = " & vn & ") and (tdate = '" & Format(tdt, "dd/MM/yyyy") & "'))", conn)
+            cmd = New OdbcCommand(" update transmaster set tcamt = " & camt & ",tot1 = " & camt & " where ((macno = " & mac & " and acno = " & acn & " and vno = " & vn & ") and (tdate = '" & tdt & "'))", conn)
         End If
         cmd.ExecuteNonQuery()
         conn.Close()
@@ -337,9 +337,9 @@ Public Class SqlConnect
     Public Sub Trans_Mod_damt(ByVal mac As Integer, ByVal acn As Integer, ByVal tdt As Date, ByVal camt As Integer, ByVal md As Integer, ByVal vn As Integer, ByVal tdt1 As Date)
         Conn_Status()
         If md = 0 Then
-            cmd = New OdbcCommand(" update transmaster set damt = " & camt & ",tot2 = " & camt & " where ((macno = " & mac & " and acno = " & acn & " and vno = " & vn & ") and (tdate = '" & Format(tdt, "dd/MM/yyyy") & "' ))", conn)
+            cmd = New OdbcCommand(" update transmaster set damt = " & camt & ",tot2 = " & camt & " where ((macno = " & mac & " and acno = " & acn & " and vno = " & vn & ") and (tdate = '" & tdt & "' ))", conn)
         Else
-            cmd = New OdbcCommand(" update transmaster set tdamt = " & camt & ",tot2 = " & camt & " where ((macno = " & mac & " and acno = " & acn & " and vno = " & vn & ") and (tdate = '" & Format(tdt, "dd/MM/yyyy") & "' ))", conn)
+            cmd = New OdbcCommand(" update transmaster set tdamt = " & camt & ",tot2 = " & camt & " where ((macno = " & mac & " and acno = " & acn & " and vno = " & vn & ") and (tdate = '" & tdt & "' ))", conn)
         End If
         cmd.ExecuteNonQuery()
         conn.Close()
