@@ -1120,6 +1120,7 @@ Public Class SqlConnect
         Else
             CompStock = 0
         End If
+        conn.Close()
     End Function
     Public Function BloodStock(ByVal cnm As String, ByVal tdt As Date, ByVal bnm As String, ByVal bg As String) As Object
         Conn_Status()
@@ -1744,18 +1745,16 @@ Public Class SqlConnect
         cmd = New OdbcCommand(StrQuery, conn)
         If Not IsDBNull(cmd.ExecuteScalar()) Then
             OdbcScalarQuery = cmd.ExecuteScalar
-        Else
-            cmd.Dispose()
-            conn.Close()
         End If
+        cmd.Dispose()
+        conn.Close()
 
     End Function
     Public Function OdbcReaderQuery(ByVal StrQuery As String)
         Conn_Status()
         cmd = New OdbcCommand(StrQuery, conn)
-        dr = cmd.ExecuteReader
-        cmd.Dispose()
-        conn.Close()
+        dr = cmd.ExecuteReader(CommandBehavior.CloseConnection)
+        Return dr
     End Function
     Public Function OdbcNonQuery(ByVal StrQuery As String)
         Conn_Status()

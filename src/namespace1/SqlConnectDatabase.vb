@@ -1421,18 +1421,17 @@ Public Class SqlConnectDatabase
         cmd = New SqlClient.SqlCommand(StrQuery, conn)
         If Not IsDBNull(cmd.ExecuteScalar) Then
             SqlScalarQuery = cmd.ExecuteScalar
-        Else
-            cmd.Dispose()
-            conn.Close()
         End If
+        cmd.Dispose()
+        conn.Close()
 
     End Function
     Function SqlReaderQuery(ByVal StrQuery As String) As Object
         Conn_Status()
         cmd = New SqlClient.SqlCommand(StrQuery, conn)
-        dr = cmd.ExecuteReader()
+        dr = cmd.ExecuteReader(CommandBehavior.CloseConnection)
         cmd.Dispose()
-        conn.Close()
+        Return dr
 
     End Function
     Function SqlNonQuery(ByVal StrQuery As String) As Object
