@@ -9,31 +9,33 @@ Public Class FrmLogin
     ByRef lpSystemTime As SYSTEMTIME) As Long
 
     Private Structure SYSTEMTIME
-        Dim wYear As Integer
-        Dim wMonth As Integer
-        Dim wDayOfWeek As Integer
-        Dim wDay As Integer
-        Dim wHour As Integer
-        Dim wMinute As Integer
-        Dim wSecond As Integer
-        Dim wMilliseconds As Integer
+        Dim wYear As Short
+        Dim wMonth As Short
+        Dim wDayOfWeek As Short
+        Dim wDay As Short
+        Dim wHour As Short
+        Dim wMinute As Short
+        Dim wSecond As Short
+        Dim wMilliseconds As Short
     End Structure
 
     Private Sub ChangeDate()
         Dim NewTime As SYSTEMTIME
 
-        ' The date comes from the working-date picker while the clock time is taken from Now.
+        ' The date comes from the working-date picker while the clock time is taken from Now; the
+        ' system clock is set in UTC.
+        Dim utc As Date = (txtdate.Value.Date + Now.TimeOfDay).ToUniversalTime
         With NewTime
             ' Use date saved in something like a DTP
-            .wYear = txtdate.Value.Year
-            .wMonth = txtdate.Value.Month
-            .wDayOfWeek = txtdate.Value.DayOfWeek
-            .wDay = txtdate.Value.Day
+            .wYear = utc.Year
+            .wMonth = utc.Month
+            .wDayOfWeek = utc.DayOfWeek
+            .wDay = utc.Day
             ' Time is kept the same
-            .wHour = Now.Hour
-            .wMinute = Now.Minute
-            .wSecond = Now.Second
-            .wMilliseconds = Now.Millisecond
+            .wHour = utc.Hour
+            .wMinute = utc.Minute
+            .wSecond = utc.Second
+            .wMilliseconds = utc.Millisecond
 
         End With
 
