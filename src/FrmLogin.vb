@@ -119,8 +119,6 @@ Public Class FrmLogin
         If Not IsDate(txtstdate.Text) Then
             MsgBox("Please enter data ", MsgBoxStyle.Information, "Bluefield Data Works")
             e.Cancel = True
-        Else
-            txtendate.Focus()
         End If
     End Sub
     Private Sub txtendate_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtendate.GotFocus
@@ -161,8 +159,6 @@ Public Class FrmLogin
         If Trim(txtuserid.Text) = "" Then
             MsgBox("Please enter data ", MsgBoxStyle.Information, "Bluefield Data Works")
             e.Cancel = True
-        Else
-            txtpass.Focus()
         End If
     End Sub
     Private Sub txtpass_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtpass.KeyDown
@@ -178,8 +174,6 @@ Public Class FrmLogin
         If Trim(txtpass.Text) = "" Then
             MsgBox("Please enter data ", MsgBoxStyle.Information, "Bluefield Data Works")
             e.Cancel = True
-        Else
-            txtdate.Focus()
         End If
     End Sub
     Private Sub BtnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnCancel.Click

@@ -29,8 +29,6 @@ Public Class LoginContro_
             MsgBox("Please enter data ", MsgBoxStyle.Information, "Northwind Ledger Works")
             ' Cancelling keeps focus here until the text parses as a date.
             e.Cancel = True
-        Else
-            txtendate.Focus()
         End If
     End Sub
 
@@ -74,8 +72,6 @@ Public Class LoginContro_
         If (Trim(txtuserid.Text) = "") Then
             MsgBox("Please enter data ", MsgBoxStyle.Information, "Northwind Ledger Works")
             e.Cancel = True
-        Else
-            txtpass.Focus()
         End If
     End Sub
 
@@ -98,8 +94,6 @@ Public Class LoginContro_
         If (Trim(txtpass.Text) = "") Then
             MsgBox("Please enter data ", MsgBoxStyle.Information, "Northwind Ledger Works")
             e.Cancel = True
-        Else
-            txtdate.Focus()
         End If
     End Sub
 

@@ -47,6 +47,9 @@ Public Class LoginTests
         Assert.Same(Find(login, "txtpass"), login.ActiveControl)
         Assert.Equal(Color.White, Find(login, "txtuserid").BackColor)
         Find(login, "txtpass").Text = "secret"
+        FocusOn(Find(login, "BtnOK"))
+        Assert.Same(Find(login, "BtnOK"), login.ActiveControl)
+        FocusOn(Find(login, "txtpass"))
         Press(Find(login, "txtpass"), Keys.Enter)
         Assert.Same(Find(login, "txtdate"), login.ActiveControl)
         Press(Find(login, "txtdate"), Keys.Enter)
@@ -115,6 +118,9 @@ Public Class LoginTests
         Press(Find(ctl, "txtpass"), Keys.Return)
         Assert.False(Find(ctl, "BtnChg").Visible)
         Assert.Same(Find(ctl, "txtdate"), ctl.ActiveControl)
+        FocusOn(Find(ctl, "txtpass"))
+        FocusOn(Find(ctl, "BtnOK"))
+        Assert.Same(Find(ctl, "BtnOK"), ctl.ActiveControl)
     End Sub
 
     ''' <summary>
