@@ -139,8 +139,8 @@ ErrProcClause:
         FirstRecord()
     End Sub
     Public Overridable Sub PreRecord()
-        ' Stops at 0, so rno never goes negative.
-        If rno > 0 Then
+        ' Stops at 1, the first record.
+        If rno > 1 Then
             rno -= 1
         End If
     End Sub

@@ -141,10 +141,10 @@ L0:
 
     End Sub
     ''' <summary>
-    ''' Stops rno at 0; calling this at 0 leaves it at 0.
+    ''' Stops rno at 1, the first record; calling this at 1 leaves it at 1.
     ''' </summary>
     Public Overridable Sub PreRecord()
-        If rno > 0 Then
+        If rno > 1 Then
             rno = rno - 1
         End If
 

@@ -66,8 +66,7 @@ Public Class ButtonPanelTests
         Click(f, "Cmdlast")
         Assert.Equal(1, RecordNo(f))
         Click(f, "cmdpre")
-        Click(f, "cmdpre")
-        Assert.Equal(0, RecordNo(f))
+        Assert.Equal(1, RecordNo(f))
         Click(f, "cmdfirst")
         Assert.Equal(1, RecordNo(f))
 
