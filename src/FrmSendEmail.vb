@@ -18,5 +18,7 @@ Public Class FrmSendEmail
         ' Send blocks the UI thread until the server answers; an SMTP or network failure throws
         ' out of this handler.
         smptobj.Send(mail)
+        mail.Dispose()
+        smptobj.Dispose()
     End Sub
 End Class
