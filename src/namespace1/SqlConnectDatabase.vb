@@ -1131,10 +1131,11 @@ Public Class SqlConnectDatabase
         cmd.Parameters.AddWithValue("@cnm", If(cnm, ""))
         cmd.Parameters.AddWithValue("@bnm", If(bnm, ""))
         If (Not IsDBNull(cmd.ExecuteScalar)) Then
-            Return cmd.ExecuteScalar
+            CompStock = cmd.ExecuteScalar
         Else
-            Return 0
+            CompStock = 0
         End If
+        conn.Close()
     End Function
     Function BloodStock(ByVal cnm As String, ByVal tdt As Date, ByVal bnm As String, ByVal bg As String) As Object
         conn.Close()
