@@ -166,16 +166,16 @@ Public Class SqlConnectDatabase
         Conn_Status()
 
         cmd = New SqlClient.SqlCommand("Select vno from transmaster where tdate = #" & Date.Today & "# order by tdate,vno desc", conn)
-        Dim a As Object
+        Dim vno As Object
         ' Each ExecuteScalar call runs the query again, so the test and the read are two round
         ' trips.
         If IsDBNull(cmd.ExecuteScalar) Then
-            a = 1
+            vno = 1
         Else
-            a = cmd.ExecuteScalar + 1
+            vno = cmd.ExecuteScalar + 1
         End If
         conn.Close()
-        Return a
+        Return vno
     End Function
 
     Sub showmsg(ByVal bt As Integer, ByVal msg As String)
@@ -979,16 +979,14 @@ Public Class SqlConnectDatabase
         Conn_Status()
         cmd = New SqlClient.SqlCommand("Select max(matcode1) from rawmaster where matcode = @cat", conn)
         cmd.Parameters.AddWithValue("@cat", If(cat, ""))
-        Dim a As Integer
+        Dim ncode As Integer
         If (Not IsDBNull(cmd.ExecuteScalar)) Then
-            a = Convert.ToInt32(cmd.ExecuteScalar) + 1
+            ncode = Convert.ToInt32(cmd.ExecuteScalar) + 1
         Else
-            a = 1
+            ncode = 1
         End If
-        Dim b As Integer
-        b = a
         conn.Close()
-        Return b
+        Return ncode
     End Function
 
     ''' <summary>
@@ -998,15 +996,14 @@ Public Class SqlConnectDatabase
         conn.Close()
         Conn_Status()
         cmd = New SqlClient.SqlCommand("Select max(donarid) from DonarInf", conn)
-        Dim a, b As Integer
+        Dim id As Integer
         If (Not IsDBNull(cmd.ExecuteScalar)) Then
-            b = Convert.ToInt32(cmd.ExecuteScalar) + 1
+            id = Convert.ToInt32(cmd.ExecuteScalar) + 1
         Else
-            b = 1
+            id = 1
         End If
-        a = b
         conn.Close()
-        Return a
+        Return id
     End Function
 
     ''' <summary>
@@ -1016,16 +1013,14 @@ Public Class SqlConnectDatabase
         conn.Close()
         Conn_Status()
         cmd = New SqlClient.SqlCommand("Select max(donarid) from Bdonation", conn)
-        Dim a As Integer
+        Dim id As Integer
         If (Not IsDBNull(cmd.ExecuteScalar)) Then
-            a = Convert.ToInt32(cmd.ExecuteScalar) + 1
+            id = Convert.ToInt32(cmd.ExecuteScalar) + 1
         Else
-            a = 1
+            id = 1
         End If
-        Dim b As Integer
-        b = a
         conn.Close()
-        Return b
+        Return id
     End Function
 
     ''' <summary>
@@ -1036,15 +1031,14 @@ Public Class SqlConnectDatabase
         conn.Close()
         Conn_Status()
         cmd = New SqlClient.SqlCommand("Select max(ycode) from DonarInf where rdate >= '" & sdt & "' and rdate <= '" & edt & "'", conn)
-        Dim a, b As Integer
+        Dim ycd As Integer
         If (Not IsDBNull(cmd.ExecuteScalar)) Then
-            b = Convert.ToInt32(cmd.ExecuteScalar) + 1
+            ycd = Convert.ToInt32(cmd.ExecuteScalar) + 1
         Else
-            b = 1
+            ycd = 1
         End If
-        a = b
         conn.Close()
-        Return a
+        Return ycd
     End Function
 
     ''' <summary>
@@ -1054,15 +1048,14 @@ Public Class SqlConnectDatabase
         conn.Close()
         Conn_Status()
         cmd = New SqlClient.SqlCommand("Select max(bagno) from Bdonation where tdate >= '" & sdt & "' and tdate <= '" & edt & "'", conn)
-        Dim a, b As Integer
+        Dim ycd As Integer
         If (Not IsDBNull(cmd.ExecuteScalar)) Then
-            b = Convert.ToInt32(cmd.ExecuteScalar) + 1
+            ycd = Convert.ToInt32(cmd.ExecuteScalar) + 1
         Else
-            b = 1
+            ycd = 1
         End If
-        a = b
         conn.Close()
-        Return a
+        Return ycd
     End Function
 
     ''' <summary>
@@ -1072,16 +1065,14 @@ Public Class SqlConnectDatabase
         conn.Close()
         Conn_Status()
         cmd = New SqlClient.SqlCommand("Select max(Pid) from PatientInf", conn)
-        Dim a As Integer
+        Dim id As Integer
         If (Not IsDBNull(cmd.ExecuteScalar)) Then
-            a = Convert.ToInt32(cmd.ExecuteScalar) + 1
+            id = Convert.ToInt32(cmd.ExecuteScalar) + 1
         Else
-            a = 1
+            id = 1
         End If
-        Dim b As Integer
-        b = a
         conn.Close()
-        Return b
+        Return id
     End Function
 
     ''' <summary>
@@ -1091,15 +1082,14 @@ Public Class SqlConnectDatabase
         conn.Close()
         Conn_Status()
         cmd = New SqlClient.SqlCommand("Select max(ycode) from PatientInf where rdate >= #" & sdt & "# and rdate <= #" & edt & "#", conn)
-        Dim a, b As Integer
+        Dim ycd As Integer
         If (Not IsDBNull(cmd.ExecuteScalar)) Then
-            b = Convert.ToInt32(cmd.ExecuteScalar) + 1
+            ycd = Convert.ToInt32(cmd.ExecuteScalar) + 1
         Else
-            b = 1
+            ycd = 1
         End If
-        a = b
         conn.Close()
-        Return a
+        Return ycd
     End Function
 
     ''' <summary>
@@ -1109,16 +1099,14 @@ Public Class SqlConnectDatabase
         conn.Close()
         Conn_Status()
         cmd = New SqlClient.SqlCommand("Select max(reqno) from Brequest", conn)
-        Dim a As Integer
+        Dim nid As Integer
         If (Not IsDBNull(cmd.ExecuteScalar)) Then
-            a = Convert.ToInt32(cmd.ExecuteScalar) + 1
+            nid = Convert.ToInt32(cmd.ExecuteScalar) + 1
         Else
-            a = 1
+            nid = 1
         End If
-        Dim b As Integer
-        b = a
         conn.Close()
-        Return b
+        Return nid
     End Function
 
     ''' <summary>
@@ -1262,10 +1250,10 @@ Public Class SqlConnectDatabase
             batches.Add(dr("batchno"))
         Loop
         dr.Close()
-        Dim a As Integer
+        Dim stock As Integer
         For Each batch As Object In batches
-            a = CBatchStock(cnm, tdt, batch)
-            If a > 0 Then
+            stock = CBatchStock(cnm, tdt, batch)
+            If stock > 0 Then
                 cmb.Items.Add(batch)
             End If
         Next
@@ -1283,10 +1271,10 @@ Public Class SqlConnectDatabase
             batches.Add(dr("batchno"))
         Loop
         dr.Close()
-        Dim a As Integer
+        Dim stock As Integer
         For Each batch As Object In batches
-            a = CBatchStock(cnm, tdt, batch)
-            If a > 0 Then
+            stock = CBatchStock(cnm, tdt, batch)
+            If stock > 0 Then
                 cmb.Items.Add(batch)
             End If
         Next
@@ -1451,9 +1439,9 @@ Public Class SqlConnectDatabase
         Conn_Status()
         cmd = New SqlClient.SqlCommand("Select count(Bagno) as a1 from Bdonation where Bagno = @bn", conn)
         cmd.Parameters.AddWithValue("@bn", If(bn, ""))
-        Dim a As Integer
-        a = cmd.ExecuteScalar
-        If a = 0 Then BgNo = True Else BgNo = False
+        Dim ct As Integer
+        ct = cmd.ExecuteScalar
+        If ct = 0 Then BgNo = True Else BgNo = False
         conn.Close()
     End Function
 
@@ -1515,31 +1503,31 @@ Public Class SqlConnectDatabase
         cmd.ExecuteNonQuery()
         cmd = New SqlClient.SqlCommand("delete from cryoBal", conn)
         cmd.ExecuteNonQuery()
-        Dim A, Ab As String
+        Dim unt, gr As String
         ' "A", "B", "AB" and "O" select both Rh forms of that group. Nothing or any other text
         ' selects every group.
         If bg = "A" Then
-            A = "A +ve"
-            Ab = "A -ve"
+            unt = "A +ve"
+            gr = "A -ve"
         Else
             If bg = "B" Then
-                A = "B +ve"
-                Ab = "B -ve"
+                unt = "B +ve"
+                gr = "B -ve"
             Else
                 If bg = "AB" Then
-                    A = "AB +ve"
-                    Ab = "AB -ve"
+                    unt = "AB +ve"
+                    gr = "AB -ve"
                 Else
                     If bg = "O" Then
-                        A = "O +ve"
-                        Ab = "O -ve"
+                        unt = "O +ve"
+                        gr = "O -ve"
                     Else
-                        A = "All"
+                        unt = "All"
                     End If
                 End If
             End If
         End If
-        If A = "All" Then
+        If unt = "All" Then
             cmd = New SqlClient.SqlCommand("Insert into wbbal (btype,bgroup,wb,bstock,cdate,edate) select last(btype),last(bgroup),bagno,last(bstock),last(ctdate),last(edate) from BlRcomp where ((tdate <= #" & edt & "#) and comptype = 'WB') group by bagno", conn)
             cmd.ExecuteNonQuery()
             cmd = New SqlClient.SqlCommand("Insert into pcvbal (btype,bgroup,pcv,bstock,cdate,edate) select last(btype),last(bgroup),(bagno),last(bstock),last(ctdate),last(edate) from BlRcomp where (( tdate <= #" & edt & "#) and comptype = 'PCV') group by bagno", conn)
@@ -1554,17 +1542,17 @@ Public Class SqlConnectDatabase
             cmd = New SqlClient.SqlCommand("Insert into cryobal (btype,bgroup,cryo,bstock,cdate,edate) select last(btype),last(bgroup),(bagno),last(bstock),last(ctdate),last(edate) from BlRcomp where (( tdate <= #" & edt & "#) and comptype = 'CRYO') group by bagno", conn)
             cmd.ExecuteNonQuery()
         Else
-            cmd = New SqlClient.SqlCommand("Insert into wbbal (btype,bgroup,wb,bstock,cdate,edate) select last(btype),last(bgroup),(bagno),last(bstock),last(ctdate),last(edate) from BlRcomp where ((tdate <= #" & edt & "#) and comptype = 'WB' and (bgroup = '" & A & "' or bgroup = '" & Ab & "')) group by bagno", conn)
+            cmd = New SqlClient.SqlCommand("Insert into wbbal (btype,bgroup,wb,bstock,cdate,edate) select last(btype),last(bgroup),(bagno),last(bstock),last(ctdate),last(edate) from BlRcomp where ((tdate <= #" & edt & "#) and comptype = 'WB' and (bgroup = '" & unt & "' or bgroup = '" & gr & "')) group by bagno", conn)
             cmd.ExecuteNonQuery()
-            cmd = New SqlClient.SqlCommand("Insert into pcvbal (btype,bgroup,pcv,bstock,cdate,edate) select last(btype),last(bgroup),(bagno),last(bstock),last(ctdate),last(edate) from BlRcomp where (( tdate <= #" & edt & "#) and comptype = 'PCV' and (bgroup = '" & A & "' or bgroup = '" & Ab & "')) group by bagno", conn)
+            cmd = New SqlClient.SqlCommand("Insert into pcvbal (btype,bgroup,pcv,bstock,cdate,edate) select last(btype),last(bgroup),(bagno),last(bstock),last(ctdate),last(edate) from BlRcomp where (( tdate <= #" & edt & "#) and comptype = 'PCV' and (bgroup = '" & unt & "' or bgroup = '" & gr & "')) group by bagno", conn)
             cmd.ExecuteNonQuery()
-            cmd = New SqlClient.SqlCommand("Insert into ffpbal (btype,bgroup,ffp,bstock,cdate,edate) select last(btype),last(bgroup),(bagno),last(bstock),last(ctdate),last(edate) from BlRcomp where (( tdate <= #" & edt & "#) and comptype = 'FFP' and (bgroup = '" & A & "' or bgroup = '" & Ab & "')) group by bagno", conn)
+            cmd = New SqlClient.SqlCommand("Insert into ffpbal (btype,bgroup,ffp,bstock,cdate,edate) select last(btype),last(bgroup),(bagno),last(bstock),last(ctdate),last(edate) from BlRcomp where (( tdate <= #" & edt & "#) and comptype = 'FFP' and (bgroup = '" & unt & "' or bgroup = '" & gr & "')) group by bagno", conn)
             cmd.ExecuteNonQuery()
-            cmd = New SqlClient.SqlCommand("Insert into rdpbal (btype,bgroup,rdp,bstock,cdate,edate) select last(btype),last(bgroup),(bagno),last(bstock),last(ctdate),last(edate) from BlRcomp where (( tdate <= #" & edt & "#) and comptype = 'RDP' and (bgroup = '" & A & "' or bgroup = '" & Ab & "')) group by bagno", conn)
+            cmd = New SqlClient.SqlCommand("Insert into rdpbal (btype,bgroup,rdp,bstock,cdate,edate) select last(btype),last(bgroup),(bagno),last(bstock),last(ctdate),last(edate) from BlRcomp where (( tdate <= #" & edt & "#) and comptype = 'RDP' and (bgroup = '" & unt & "' or bgroup = '" & gr & "')) group by bagno", conn)
             cmd.ExecuteNonQuery()
-            cmd = New SqlClient.SqlCommand("Insert into sdpbal (btype,bgroup,sdp,bstock,cdate,edate) select last(btype),last(bgroup),(bagno),last(bstock),last(ctdate),last(edate) from BlRcomp where (( tdate <= #" & edt & "#) and comptype = 'SDP' and (bgroup = '" & A & "' or bgroup = '" & Ab & "')) group by bagno", conn)
+            cmd = New SqlClient.SqlCommand("Insert into sdpbal (btype,bgroup,sdp,bstock,cdate,edate) select last(btype),last(bgroup),(bagno),last(bstock),last(ctdate),last(edate) from BlRcomp where (( tdate <= #" & edt & "#) and comptype = 'SDP' and (bgroup = '" & unt & "' or bgroup = '" & gr & "')) group by bagno", conn)
             cmd.ExecuteNonQuery()
-            cmd = New SqlClient.SqlCommand("Insert into cryobal (btype,bgroup,cryo,bstock,cdate,edate) select last(btype),last(bgroup),(bagno),last(bstock),last(ctdate),last(edate) from BlRcomp where (( tdate <= #" & edt & "# and bstock = " & 1 & ") and comptype = 'CRYO' and (bgroup = '" & A & "' or bgroup = '" & Ab & "')) group by bagno", conn)
+            cmd = New SqlClient.SqlCommand("Insert into cryobal (btype,bgroup,cryo,bstock,cdate,edate) select last(btype),last(bgroup),(bagno),last(bstock),last(ctdate),last(edate) from BlRcomp where (( tdate <= #" & edt & "# and bstock = " & 1 & ") and comptype = 'CRYO' and (bgroup = '" & unt & "' or bgroup = '" & gr & "')) group by bagno", conn)
             cmd.ExecuteNonQuery()
         End If
         conn.Close()
@@ -1589,29 +1577,29 @@ Public Class SqlConnectDatabase
         cmd = New SqlClient.SqlCommand("delete from cryoBal", conn)
         cmd.ExecuteNonQuery()
         Dim bg As String
-        Dim A, Ab As String
+        Dim unt, gr As String
         If bg = "A" Then
-            A = "A +ve"
-            Ab = "A -ve"
+            unt = "A +ve"
+            gr = "A -ve"
         Else
             If bg = "B" Then
-                A = "B +ve"
-                Ab = "B -ve"
+                unt = "B +ve"
+                gr = "B -ve"
             Else
                 If bg = "AB" Then
-                    A = "AB +ve"
-                    Ab = "AB -ve"
+                    unt = "AB +ve"
+                    gr = "AB -ve"
                 Else
                     If bg = "O" Then
-                        A = "O +ve"
-                        Ab = "O -ve"
+                        unt = "O +ve"
+                        gr = "O -ve"
                     Else
-                        A = "All"
+                        unt = "All"
                     End If
                 End If
             End If
         End If
-        If A = "All" Then
+        If unt = "All" Then
             cmd = New SqlClient.SqlCommand("Insert into wbbal (btype,bgroup,wb) select btype,bgroup,bagno from UntestedReg where comptype = 'WB' order by bagno", conn)
             cmd.ExecuteNonQuery()
             cmd = New SqlClient.SqlCommand("Insert into pcvbal (btype,bgroup,pcv) select btype,bgroup,bagno from UntestedReg where comptype = 'PCV' order by bagno", conn)
@@ -1625,17 +1613,17 @@ Public Class SqlConnectDatabase
             cmd = New SqlClient.SqlCommand("Insert into cryobal (btype,bgroup,cryo) select btype,bgroup,bagno from UntestedReg where comptype = 'CRYO' order by bagno", conn)
             cmd.ExecuteNonQuery()
         Else
-            cmd = New SqlClient.SqlCommand("Insert into wbbal (btype,bgroup,wb) select btype,bgroup,bagno from UntestedReg where comptype = 'WB' and (bgroup = '" & A & "' or bgroup = '" & Ab & "')) order by bagno", conn)
+            cmd = New SqlClient.SqlCommand("Insert into wbbal (btype,bgroup,wb) select btype,bgroup,bagno from UntestedReg where comptype = 'WB' and (bgroup = '" & unt & "' or bgroup = '" & gr & "')) order by bagno", conn)
             cmd.ExecuteNonQuery()
-            cmd = New SqlClient.SqlCommand("Insert into pcvbal (btype,bgroup,pcv) select btype,bgroup,bagno from UntestedReg where comptype = 'PCV' and (bgroup = '" & A & "' or bgroup = '" & Ab & "')) order by bagno", conn)
+            cmd = New SqlClient.SqlCommand("Insert into pcvbal (btype,bgroup,pcv) select btype,bgroup,bagno from UntestedReg where comptype = 'PCV' and (bgroup = '" & unt & "' or bgroup = '" & gr & "')) order by bagno", conn)
             cmd.ExecuteNonQuery()
-            cmd = New SqlClient.SqlCommand("Insert into ffpbal (btype,bgroup,ffp) select btype,bgroup,bagno from UntestedReg where comptype = 'FFP' and (bgroup = '" & A & "' or bgroup = '" & Ab & "')) order by bagno", conn)
+            cmd = New SqlClient.SqlCommand("Insert into ffpbal (btype,bgroup,ffp) select btype,bgroup,bagno from UntestedReg where comptype = 'FFP' and (bgroup = '" & unt & "' or bgroup = '" & gr & "')) order by bagno", conn)
             cmd.ExecuteNonQuery()
-            cmd = New SqlClient.SqlCommand("Insert into rdpbal (btype,bgroup,rdp) select btype,bgroup,bagno from UntestedReg where comptype = 'RDP' and (bgroup = '" & A & "' or bgroup = '" & Ab & "')) order by bagno", conn)
+            cmd = New SqlClient.SqlCommand("Insert into rdpbal (btype,bgroup,rdp) select btype,bgroup,bagno from UntestedReg where comptype = 'RDP' and (bgroup = '" & unt & "' or bgroup = '" & gr & "')) order by bagno", conn)
             cmd.ExecuteNonQuery()
-            cmd = New SqlClient.SqlCommand("Insert into pcvbal (btype,bgroup,pcv) select btype,bgroup,bagno from UntestedReg where comptype = 'SDP' and (bgroup = '" & A & "' or bgroup = '" & Ab & "')) order by bagno", conn)
+            cmd = New SqlClient.SqlCommand("Insert into pcvbal (btype,bgroup,pcv) select btype,bgroup,bagno from UntestedReg where comptype = 'SDP' and (bgroup = '" & unt & "' or bgroup = '" & gr & "')) order by bagno", conn)
             cmd.ExecuteNonQuery()
-            cmd = New SqlClient.SqlCommand("Insert into cryobal (btype,bgroup,cryo) select btype,bgroup,bagno from UntestedReg where comptype = 'CRYO' and (bgroup = '" & A & "' or bgroup = '" & Ab & "')) order by bagno", conn)
+            cmd = New SqlClient.SqlCommand("Insert into cryobal (btype,bgroup,cryo) select btype,bgroup,bagno from UntestedReg where comptype = 'CRYO' and (bgroup = '" & unt & "' or bgroup = '" & gr & "')) order by bagno", conn)
             cmd.ExecuteNonQuery()
         End If
         conn.Close()
