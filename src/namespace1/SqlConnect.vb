@@ -28,12 +28,12 @@ Public Class SqlConnect
     ''' </summary>
     <DllImport("ODBCCP32.DLL", EntryPoint:="SQLConfigDataSource", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)> _
     Private Shared Function SQLConfigDataSource(ByVal hwndParent As Integer, _
-        ByVal ByValfRequest As Integer, _
+        ByVal fRequest As Integer, _
         ByVal lpszDriver As String, _
         ByVal lpszAttributes As Byte()) As Integer
     End Function
-    Private Shared Function SQLConfigDataSource(ByVal hwndParent As Integer, ByVal ByValfRequest As Integer, ByVal lpszDriver As String, ByVal lpszAttributes As String) As Integer
-        Return SQLConfigDataSource(hwndParent, ByValfRequest, lpszDriver, System.Text.Encoding.Default.GetBytes(lpszAttributes & vbNullChar))
+    Private Shared Function SQLConfigDataSource(ByVal hwndParent As Integer, ByVal fRequest As Integer, ByVal lpszDriver As String, ByVal lpszAttributes As String) As Integer
+        Return SQLConfigDataSource(hwndParent, fRequest, lpszDriver, System.Text.Encoding.Default.GetBytes(lpszAttributes & vbNullChar))
     End Function
     Private Enum enuOperation As Integer
         ODBC_ADD_DSN = 1 ' Add data source
@@ -125,18 +125,17 @@ Public Class SqlConnect
         attributes += "DATAPATHNAME='" & fnm & "'" & vbNullChar
         attributes += ";uid=admin" & vbNullChar
         attributes += ";pwd=<DSN_PASSWORD>" & vbNullChar
-        Dim ret = SQLConfigDataSource(0, 3, cd, attributes)
+        Dim ret = SQLConfigDataSource(vbAPINull, ODBC_REMOVE_DSN, cd, attributes)
     End Sub
     Public Sub CreateUserDSN(ByVal fnm As String)
-        Dim path = fnm
         Dim DSN As String = "pats"
         Dim Request As Integer
         Dim cd As String = "Microsoft Access Driver (*.mdb, *.accdb)"
         Dim attributes As String = "DSN=" & DSN & vbNullChar
         attributes += ";uid=admin" & vbNullChar
         attributes += ";pwd=<DSN_PASSWORD>" & vbNullChar
-        attributes += "DBQ=" & path & vbNullChar
-        Request = SQLConfigDataSource(0, 1, cd, attributes)
+        attributes += "DBQ=" & fnm & vbNullChar
+        Request = SQLConfigDataSource(vbAPINull, ODBC_ADD_DSN, cd, attributes)
     End Sub
     Public Sub WebConnect()
         Dim constr As String = "DRIVER={SQL Server};SERVER=" & My.Settings.WebServer & ";DATABASE=vendordb;UID=<DB_USER>;PWD=<DB_PASSWORD>"
