@@ -24,16 +24,16 @@ Public Class FrmBtnCtlEng
     ''' </summary>
     Public Overridable Sub EditMode(ByVal lEdit As Boolean)
         If lEdit = True Then
-            On Error GoTo L0
+            On Error GoTo ErrProcClause
             cmdModify.Enabled = False
 
             cmddelete.Enabled = False
             cmdclose.Enabled = False
 
-            ' Keeps the normal path from running into the L0 handler, which beeps and shows a
-            ' message instead of raising the error.
+            ' Keeps the normal path from running into the ErrProcClause handler, which beeps and
+            ' shows a message instead of raising the error.
             Exit Sub
-L0:
+ErrProcClause:
             Beep()
             MsgBox("Invalid Procedure", MsgBoxStyle.Exclamation, "Contoso Business Services")
         Else

@@ -9,16 +9,16 @@ Public Class FrmSendEmail
         mail.From = New MailAddress("sender@mail.example")
         mail.Body = "This is test message from Vb.net"
 
-        Dim smptobj As SmtpClient = New SmtpClient(My.Settings.SmtpHost)
+        Dim smtpobj As SmtpClient = New SmtpClient(My.Settings.SmtpHost)
         ' SmtpClient upgrades the plain connection with STARTTLS, so the server must offer it on
         ' this port.
-        smptobj.EnableSsl = True
-        smptobj.Credentials = New System.Net.NetworkCredential("sender", "YOUR_PASSWORD")
-        smptobj.Port = "25"
+        smtpobj.EnableSsl = True
+        smtpobj.Credentials = New System.Net.NetworkCredential("sender", "YOUR_PASSWORD")
+        smtpobj.Port = 25
         ' Send blocks the UI thread until the server answers; an SMTP or network failure throws
         ' out of this handler.
-        smptobj.Send(mail)
+        smtpobj.Send(mail)
         mail.Dispose()
-        smptobj.Dispose()
+        smtpobj.Dispose()
     End Sub
 End Class

@@ -1,20 +1,20 @@
 Public Class LoginContro_
 
     Private Sub txtstdate_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtstdate.GotFocus
-        Dim d As String
-        Dim e1 As DateTime
+        Dim achr As String
+        Dim dt1 As DateTime
         ' From April to December the year starts on April 1 of this year; January to March it
         ' starts on April 1 of last year. For example, on 15 Feb 2024 the start is 1 April 2023.
         If (Month(Date.Today) > 3 And Month(Date.Today) <= 12) Then
             ' Str puts a leading space before positive numbers, so Trim is needed before joining.
-            d = "04/01/" & Trim(Str(Year(Date.Today)))
+            achr = "04/01/" & Trim(Str(Year(Date.Today)))
         Else
-            d = "04/01/" & Trim(Str(Year(Date.Today) - 1))
+            achr = "04/01/" & Trim(Str(Year(Date.Today) - 1))
         End If
         ' The string is month first, so it is read with a fixed format and the invariant culture,
         ' whatever the user's regional date order.
-        e1 = Date.ParseExact(d, "MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture)
-        txtstdate.Text = e1
+        dt1 = Date.ParseExact(achr, "MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture)
+        txtstdate.Text = dt1
     End Sub
 
     Private Sub txtstdate_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtstdate.KeyDown
@@ -33,17 +33,17 @@ Public Class LoginContro_
     End Sub
 
     Private Sub txtendate_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtendate.GotFocus
-        Dim d As String
-        Dim e1 As DateTime
+        Dim achr As String
+        Dim dt1 As DateTime
         ' January to March end on March 31 of this year; later months end on March 31 of next
         ' year. For example, on 10 May 2024 the end is 31 March 2025.
         If Not (Month(Date.Today) > 3) Then
-            d = "03/31/" & Trim(Str(Year(Date.Today)))
+            achr = "03/31/" & Trim(Str(Year(Date.Today)))
         Else
-            d = "03/31/" & Trim(Str(Year(Date.Today) + 1))
+            achr = "03/31/" & Trim(Str(Year(Date.Today) + 1))
         End If
-        e1 = Date.ParseExact(d, "MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture)
-        txtendate.Text = e1
+        dt1 = Date.ParseExact(achr, "MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture)
+        txtendate.Text = dt1
     End Sub
 
     Private Sub txtendate_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtendate.KeyDown
