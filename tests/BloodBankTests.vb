@@ -1,10 +1,10 @@
 
 ''' <summary>
-''' Jobs 13 and 14: blood stock and the registers through both data helpers on the SQL Server
+''' Blood stock and the registers through both data helpers on the SQL Server
 ''' stand-in; the registers each class builds its own way are tested in its subclass.
 ''' </summary>
 Public MustInherit Class BloodBankTests
-    Inherits DataJobTests
+    Inherits DataHelperTests
 
     Protected Sub New(ByVal odbc As Boolean)
         MyBase.New(odbc)

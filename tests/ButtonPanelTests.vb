@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports Applications
 
 ''' <summary>
-''' Jobs 3 and 4: the data-entry base forms FrmBtnControl (Marathi) and FrmBtnCtlEng (English),
+''' The data-entry base forms FrmBtnControl (Marathi) and FrmBtnCtlEng (English),
 ''' which share the button panel's rules.
 ''' </summary>
 Public Class ButtonPanelTests

@@ -1,9 +1,9 @@
 ''' <summary>
-''' Jobs 8–11 and 17 through both data helpers on the SQL Server stand-in, seeded through the
-''' library's own SqlNonQuery or OdbcNonQuery.
+''' Lookups and raw queries through both data helpers on the SQL Server stand-in, seeded
+''' through the library's own SqlNonQuery or OdbcNonQuery.
 ''' </summary>
 Public MustInherit Class DataLookupTests
-    Inherits DataJobTests
+    Inherits DataHelperTests
 
     Protected Sub New(ByVal odbc As Boolean)
         MyBase.New(odbc)

@@ -2,7 +2,7 @@ Imports Mono.Unix.Native
 Imports Applications.namespace1
 
 ''' <summary>
-''' Job 16: the drive binding, through the Scripting.FileSystemObject stand-in in stubs/ and
+''' The drive binding, through the Scripting.FileSystemObject stand-in in stubs/ and
 ''' SqlConnectDatabase on the SQL Server stand-in. The check stays as written.
 ''' </summary>
 Public Class DriveBindingTests

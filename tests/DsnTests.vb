@@ -2,7 +2,7 @@ Imports System.IO
 Imports Applications.namespace1
 
 ''' <summary>
-''' Job 7: SqlConnect's ODBC data source "pats", written through SQLConfigDataSource into the
+''' SqlConnect's ODBC data source "pats", written through SQLConfigDataSource into the
 ''' user data sources of the run (ODBCINI), then used by Connect(odname).
 ''' </summary>
 Public Class DsnTests

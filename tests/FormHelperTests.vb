@@ -1,8 +1,8 @@
 ''' <summary>
-''' Job 15: the form helpers of both data helpers, used on real controls under Xvfb.
+''' The form helpers of both data helpers, used on real controls under Xvfb.
 ''' </summary>
 Public MustInherit Class FormHelperTests
-    Inherits DataJobTests
+    Inherits DataHelperTests
     Implements IDisposable
 
     Protected Sub New(ByVal odbc As Boolean)

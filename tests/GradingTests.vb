@@ -1,9 +1,9 @@
 
 ''' <summary>
-''' Job 12: nutrition grading through both data helpers on the SQL Server stand-in.
+''' Nutrition grading through both data helpers on the SQL Server stand-in.
 ''' </summary>
 Public MustInherit Class GradingTests
-    Inherits DataJobTests
+    Inherits DataHelperTests
 
     Protected Sub New(ByVal odbc As Boolean)
         MyBase.New(odbc)

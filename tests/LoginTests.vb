@@ -1,7 +1,7 @@
 Imports Applications
 
 ''' <summary>
-''' Jobs 1 and 2: the login dialog FrmLogin and the login control LoginContro_.
+''' The login dialog FrmLogin and the login control LoginContro_.
 ''' </summary>
 Public Class LoginTests
     Implements IDisposable

@@ -3,7 +3,7 @@ Imports System.Net.Mail
 Imports Applications
 
 ''' <summary>
-''' Job 5: FrmSendEmail's button sends the test mail to the SMTP stand-in that tests/run starts
+''' FrmSendEmail's button sends the test mail to the SMTP stand-in that tests/run starts
 ''' (SMTP_MAIL is its message folder, SMTP_LOGINS the logins it accepts).
 ''' </summary>
 Public Class MailTests

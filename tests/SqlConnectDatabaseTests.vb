@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 Imports Applications.namespace1
 
 ''' <summary>
-''' Job 6 through SqlConnectDatabase on the SQL Server stand-in: SQL logins, the SqlConnect overloads
+''' SqlConnectDatabase on the SQL Server stand-in: SQL logins, the SqlConnect overloads
 ''' and WebConnect.
 ''' </summary>
 Public Class SqlConnectDatabaseTests

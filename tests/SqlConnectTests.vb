@@ -2,7 +2,7 @@ Imports System.Data.Odbc
 Imports Applications.namespace1
 
 ''' <summary>
-''' Jobs 6, 8–10 through SqlConnect (ODBC over FreeTDS) where it has members SqlConnectDatabase
+''' SqlConnect (ODBC over FreeTDS) where it has members SqlConnectDatabase
 ''' lacks, on the SQL Server stand-in.
 ''' </summary>
 Public Class SqlConnectTests

@@ -30,10 +30,10 @@ Module SqlStandIn
 End Module
 
 ''' <summary>
-''' Base of the data-job tests: each runs through SqlConnectDatabase (SqlClient) and through
+''' Base of the data helper tests: each runs through SqlConnectDatabase (SqlClient) and through
 ''' SqlConnect (ODBC over FreeTDS), late bound, both on the SQL Server stand-in.
 ''' </summary>
-Public MustInherit Class DataJobTests
+Public MustInherit Class DataHelperTests
     Protected ReadOnly UsesOdbc As Boolean
     Protected ReadOnly db As Object
 

@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 Imports Applications.namespace1
 
 ''' <summary>
-''' Job 6, Windows login: Integrated Security through Kerberos, with the realm of
+''' Windows login: Integrated Security through Kerberos, with the realm of
 ''' stubs/kerberos/setup that tests/run starts and the ticket it kinits.
 ''' </summary>
 Public Class WindowsLoginTests
